@@ -5,3 +5,311 @@ CREATE TABLE SEQMF (
   SEQNO  integer NOT NULL DEFAULT 0,
   PRIMARY KEY (KAISYA, SEQID)
 );
+-- マスター (common/Masters/ と src の SQL が読む列)
+-- 商品 (店舗ロック時は TENPO 0 の行)
+CREATE TABLE SYOHN (
+  KAISYA   integer NOT NULL,
+  TENPO    integer NOT NULL,
+  CD       bigint  NOT NULL,
+  NM       varchar(60) NOT NULL DEFAULT '',
+  KAKERITU numeric(13,2) NOT NULL DEFAULT 0,
+  DELDATE  integer NOT NULL DEFAULT 0,
+  ITAK     integer NOT NULL DEFAULT 0,
+  SIIRE    integer NOT NULL DEFAULT 0,
+  SETKUB   integer NOT NULL DEFAULT 0,
+  BUMON    integer NOT NULL DEFAULT 0,
+  SIRTAX   integer NOT NULL DEFAULT 0,
+  MAKER    integer NOT NULL DEFAULT 0,
+  KIKAKCD6 integer NOT NULL DEFAULT 0,
+  DKIN     numeric(13,2) NOT NULL DEFAULT 0,
+  DKINS    numeric(13,2) NOT NULL DEFAULT 0,
+  UKIN     numeric(13,2) NOT NULL DEFAULT 0,
+  UKINS    numeric(13,2) NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, TENPO, CD)
+);
+
+-- 店舗
+CREATE TABLE TENPO (
+  KAISYA  integer NOT NULL,
+  CD      integer NOT NULL,
+  NM      varchar(40) NOT NULL DEFAULT '',
+  DELDATE integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, CD)
+);
+
+-- 仕入先
+CREATE TABLE SIIRE (
+  KAISYA    integer NOT NULL,
+  CD        integer NOT NULL,
+  NM        varchar(40) NOT NULL DEFAULT '',
+  SOUGAKU   integer NOT NULL DEFAULT 0,
+  TAXKUBN   integer NOT NULL DEFAULT 0,
+  TAXCOMP   integer NOT NULL DEFAULT 0,
+  HAKUBN    integer NOT NULL DEFAULT 0,
+  HAHOU     integer NOT NULL DEFAULT 0,
+  DKEI_COMP integer NOT NULL DEFAULT 0,
+  UKEI_COMP integer NOT NULL DEFAULT 0,
+  CYOUAI    integer NOT NULL DEFAULT 0,
+  DELDATE   integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, CD)
+);
+
+-- 担当者 (PASSWORD 0 = なし)
+CREATE TABLE TANTO (
+  KAISYA   integer NOT NULL,
+  CD       bigint  NOT NULL,
+  NM       varchar(40) NOT NULL DEFAULT '',
+  PASSWORD integer NOT NULL DEFAULT 0,
+  LEVEL    integer NOT NULL DEFAULT 0,
+  DELDATE  integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, CD)
+);
+
+-- 部門
+CREATE TABLE BUMON (
+  KAISYA  integer NOT NULL,
+  CD      integer NOT NULL,
+  NM      varchar(40) NOT NULL DEFAULT '',
+  SIRTAX  integer NOT NULL DEFAULT 0,
+  IKUBN   integer NOT NULL DEFAULT 0,
+  DELDATE integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, CD)
+);
+
+-- 帳合先 (gdtbTYOUAI)
+CREATE TABLE TYOUAI (
+  KAISYA  integer NOT NULL,
+  CD      integer NOT NULL,
+  NM      varchar(40) NOT NULL DEFAULT '',
+  DELDATE integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, CD)
+);
+
+-- セット構成 (CD = セット JAN, JAN = 構成品)
+CREATE TABLE SETMF (
+  KAISYA integer NOT NULL,
+  TENPO  integer NOT NULL,
+  CD     bigint  NOT NULL,
+  GYO    integer NOT NULL,
+  JAN    bigint  NOT NULL DEFAULT 0,
+  KOSU   numeric(13,2) NOT NULL DEFAULT 0,
+  DKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  DKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  UKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  UKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, TENPO, CD, GYO)
+);
+
+-- 消費税率 (SDATE..EDATE の伝票日付に RATE %)
+CREATE TABLE TAXMF (
+  KAISYA integer NOT NULL,
+  SDATE  integer NOT NULL,
+  EDATE  integer NOT NULL,
+  RATE   numeric(5,2) NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, SDATE)
+);
+
+-- システム (SIRLOCK 仕入ロック日, HASU 端数処理, SIDENGYO 仕入伝票最大行)
+CREATE TABLE SYSTM (
+  KAISYA   integer NOT NULL,
+  SIRLOCK  integer NOT NULL DEFAULT 0,
+  HASU     integer NOT NULL DEFAULT 0,
+  SIDENGYO integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA)
+);
+
+-- その他名称・オプション (MAIN 999 = オプション)
+CREATE TABLE SNAME (
+  KAISYA integer NOT NULL,
+  MAIN   integer NOT NULL,
+  SUB    bigint  NOT NULL,
+  NM     varchar(40) NOT NULL DEFAULT '',
+  VALUE1 numeric(13,2) NOT NULL DEFAULT 0,
+  VALUE2 numeric(13,2) NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, MAIN, SUB)
+);
+
+-- ＥＯＳコード → JAN
+CREATE TABLE EOSCD (
+  KAISYA integer NOT NULL,
+  TENPO  integer NOT NULL,
+  SIIRE  integer NOT NULL,
+  EOSCD  bigint  NOT NULL,
+  JAN    bigint  NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, TENPO, SIIRE, EOSCD)
+);
+-- 仕入伝票・発注伝票・原価変更の対象 (common/Slips: clsSITZ, clsHACY, clsDKIN_UPDATE)
+-- Dates are yyyymmdd, times hhmmss. DELDATE = 0 is a live row, otherwise the date it was deleted.
+
+-- 仕入伝票ヘッダ (one row per slip and SEQ; a change re-inserts the slip under a new SEQ)
+CREATE TABLE SITZT (
+  KAISYA integer NOT NULL,
+  S_DATE integer NOT NULL,
+  TENPO  integer NOT NULL,
+  KUBN   integer NOT NULL,
+  SIIRE  integer NOT NULL,
+  DDATE  integer NOT NULL,
+  DENP   integer NOT NULL,
+  SEQ    integer NOT NULL,
+  CYOUAI integer NOT NULL DEFAULT 0,
+  TNMTNO integer NOT NULL DEFAULT 0,
+  TANTO  bigint  NOT NULL DEFAULT 0,
+  GYO    integer NOT NULL DEFAULT 0,
+  TKOSU  numeric(13,2) NOT NULL DEFAULT 0,
+  TDKEI  numeric(13,2) NOT NULL DEFAULT 0,
+  TDKEIS numeric(13,2) NOT NULL DEFAULT 0,
+  TDKEIN numeric(13,2) NOT NULL DEFAULT 0,
+  TUKEI  numeric(13,2) NOT NULL DEFAULT 0,
+  TUKEIS numeric(13,2) NOT NULL DEFAULT 0,
+  TUKEIN numeric(13,2) NOT NULL DEFAULT 0,
+  SZEI_TAISYO_D numeric(13,2) NOT NULL DEFAULT 0,
+  SZEI_TAISYO_U numeric(13,2) NOT NULL DEFAULT 0,
+  SZEI_TAISYO_K numeric(13,2) NOT NULL DEFAULT 0,
+  UZEI_TAISYO_D numeric(13,2) NOT NULL DEFAULT 0,
+  UZEI_TAISYO_U numeric(13,2) NOT NULL DEFAULT 0,
+  HZEI_TAISYO_D numeric(13,2) NOT NULL DEFAULT 0,
+  HZEI_TAISYO_U numeric(13,2) NOT NULL DEFAULT 0,
+  NEBIKI  numeric(13,2) NOT NULL DEFAULT 0,
+  SORYO   numeric(13,2) NOT NULL DEFAULT 0,
+  TAXKIN  numeric(13,2) NOT NULL DEFAULT 0,
+  TAXKKIN numeric(13,2) NOT NULL DEFAULT 0,
+  ITAK    integer NOT NULL DEFAULT 0,
+  SKEI    numeric(13,2) NOT NULL DEFAULT 0,
+  TEGATA  bigint  NOT NULL DEFAULT 0,
+  TEDATE  integer NOT NULL DEFAULT 0,
+  TESURYO numeric(13,2) NOT NULL DEFAULT 0,
+  ZAN     bigint  NOT NULL DEFAULT 0,
+  TKKEI   numeric(13,2) NOT NULL DEFAULT 0,
+  TKKEIS  numeric(13,2) NOT NULL DEFAULT 0,
+  TKKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  TPKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  DENPR   integer NOT NULL DEFAULT 0,          -- 1 = still to print
+  MEMO    varchar(200) NOT NULL DEFAULT ' ',
+  DELDATE integer NOT NULL DEFAULT 0,
+  PGMID   varchar(20) NOT NULL DEFAULT ' ',
+  KOSDATE integer NOT NULL DEFAULT 0,
+  KOSTIME integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DDATE, DENP, SEQ)
+);
+
+-- 仕入伝票明細 (BGYO = 0: slip line GYO; BGYO > 0: component BGYO of the set on line GYO)
+CREATE TABLE SITZM (
+  KAISYA integer NOT NULL,
+  S_DATE integer NOT NULL,
+  TENPO  integer NOT NULL,
+  KUBN   integer NOT NULL,
+  SIIRE  integer NOT NULL,
+  DDATE  integer NOT NULL,
+  DENP   integer NOT NULL,
+  SEQ    integer NOT NULL,
+  GYO    integer NOT NULL,
+  BGYO   integer NOT NULL DEFAULT 0,
+  CYOUAI integer NOT NULL DEFAULT 0,
+  MKUBN  integer NOT NULL DEFAULT 0,
+  TANTO  bigint  NOT NULL DEFAULT 0,
+  MAKER  integer NOT NULL DEFAULT 0,
+  BUMON  integer NOT NULL DEFAULT 0,
+  JAN    bigint  NOT NULL DEFAULT 0,
+  TOKUBAI integer NOT NULL DEFAULT 0,
+  HAHOU  integer NOT NULL DEFAULT 0,
+  ITAK   integer NOT NULL DEFAULT 0,
+  TAXKUBN integer NOT NULL DEFAULT 0,
+  ZKOSIN integer NOT NULL DEFAULT 0,
+  NFLAG  integer NOT NULL DEFAULT 0,
+  KOSU   numeric(13,2) NOT NULL DEFAULT 0,
+  DKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  DKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  DKINN  numeric(13,2) NOT NULL DEFAULT 0,
+  UKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  UKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  UKINN  numeric(13,2) NOT NULL DEFAULT 0,
+  DKEI   numeric(13,2) NOT NULL DEFAULT 0,
+  DKEIS  numeric(13,2) NOT NULL DEFAULT 0,
+  DKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  UKEI   numeric(13,2) NOT NULL DEFAULT 0,
+  UKEIS  numeric(13,2) NOT NULL DEFAULT 0,
+  UKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  KKEI   numeric(13,2) NOT NULL DEFAULT 0,
+  KKEIS  numeric(13,2) NOT NULL DEFAULT 0,
+  KKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  PKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  NDATE  integer NOT NULL DEFAULT 0,
+  HSDATE integer NOT NULL DEFAULT 0,           -- link to the order line (HACYM)
+  HDENP  integer NOT NULL DEFAULT 0,
+  HGYO   integer NOT NULL DEFAULT 0,
+  DELDATE integer NOT NULL DEFAULT 0,
+  PGMID   varchar(20) NOT NULL DEFAULT ' ',
+  KOSDATE integer NOT NULL DEFAULT 0,
+  KOSTIME integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DDATE, DENP, SEQ, GYO, BGYO)
+);
+
+-- 発注伝票ヘッダ / 明細 (KUBN 1)
+CREATE TABLE HACYT (
+  KAISYA integer NOT NULL,
+  S_DATE integer NOT NULL,
+  TENPO  integer NOT NULL,
+  KUBN   integer NOT NULL,
+  SIIRE  integer NOT NULL,
+  DENP   integer NOT NULL,
+  TANTO  bigint  NOT NULL DEFAULT 0,
+  DELDATE integer NOT NULL DEFAULT 0,
+  PGMID   varchar(20) NOT NULL DEFAULT ' ',
+  KOSDATE integer NOT NULL DEFAULT 0,
+  KOSTIME integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DENP)
+);
+
+CREATE TABLE HACYM (
+  KAISYA integer NOT NULL,
+  S_DATE integer NOT NULL,
+  TENPO  integer NOT NULL,
+  KUBN   integer NOT NULL,
+  SIIRE  integer NOT NULL,
+  DENP   integer NOT NULL,
+  GYO    integer NOT NULL,
+  TANTO  bigint  NOT NULL DEFAULT 0,
+  MAKER  integer NOT NULL DEFAULT 0,
+  BUMON  integer NOT NULL DEFAULT 0,
+  JAN    bigint  NOT NULL DEFAULT 0,
+  HAHOU  integer NOT NULL DEFAULT 0,
+  ITAK   integer NOT NULL DEFAULT 0,
+  TAXKUBN integer NOT NULL DEFAULT 0,
+  DKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  DKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  UKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  UKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  KOSU   numeric(13,2) NOT NULL DEFAULT 0,
+  SIKOSU numeric(13,2) NOT NULL DEFAULT 0,     -- received so far
+  NDATE  integer NOT NULL DEFAULT 0,
+  SIDATE integer NOT NULL DEFAULT 0,
+  SIDENP integer NOT NULL DEFAULT 0,           -- purchase slip that received it (0 = none)
+  SIENDDATE integer NOT NULL DEFAULT 0,
+  MEMO1  varchar(200) NOT NULL DEFAULT ' ',
+  DELDATE integer NOT NULL DEFAULT 0,
+  KOSTANTO bigint NOT NULL DEFAULT 0,
+  PGMID   varchar(20) NOT NULL DEFAULT ' ',
+  KOSDATE integer NOT NULL DEFAULT 0,
+  KOSTIME integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DENP, GYO)
+);
+
+-- 原価変更 (FncDKIN_Update_Main) の対象: 移動・売上・取置・棚卸・在庫
+CREATE TABLE IDO (
+  KAISYA integer NOT NULL,
+  TENPO  integer NOT NULL,
+  DDATE  integer NOT NULL,
+  JAN    bigint  NOT NULL,
+  KOSU   numeric(13,2) NOT NULL DEFAULT 0,
+  DKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  DKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  DKINN  numeric(13,2) NOT NULL DEFAULT 0
+);
+CREATE TABLE URIAGE  (LIKE IDO);
+CREATE TABLE TORIOKI (LIKE IDO);
+CREATE TABLE TANA    (LIKE IDO);
+CREATE TABLE ZAIKO   (LIKE IDO);
+-- 起動に要る行: 会社 1 のシステム行と消費税率
+INSERT INTO SYSTM (KAISYA, SIRLOCK, HASU, SIDENGYO) VALUES (1, 20000101, 0, 0);
+INSERT INTO TAXMF (KAISYA, SDATE, EDATE, RATE) VALUES (1, 19000101, 20190930, 8.00);
+INSERT INTO TAXMF (KAISYA, SDATE, EDATE, RATE) VALUES (1, 20191001, 99991231, 10.00);

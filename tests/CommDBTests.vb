@@ -2,6 +2,9 @@ Imports System.IO
 Imports Oracle.DataAccess.Client
 Imports Xunit
 
+' The tests share one database: they run one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 '--- 共通設定・接続・採番 (clsCommDB) と Oracle の SQL の読み替え
 Public Class CommDBTests
 

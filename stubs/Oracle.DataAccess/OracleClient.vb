@@ -217,7 +217,7 @@ Namespace Oracle.DataAccess.Client
         End Function
 
         Public Function GetName(ByVal intIndex As Integer) As String
-            Return mdr.GetName(intIndex)
+            Return mdr.GetName(intIndex).ToUpperInvariant()
         End Function
 
         Public Sub Close()
@@ -250,7 +250,12 @@ Namespace Oracle.DataAccess.Client
         Public Function Fill(ByVal dtb As DataTable) As Integer
             Using cmd As NpgsqlCommand = SelectCommand.fncMakePg()
                 Using da As New NpgsqlDataAdapter(cmd)
-                    Return da.Fill(dtb)
+                    Dim intCount As Integer = da.Fill(dtb)
+                    ' Oracle は列名を大文字で返す
+                    For Each col As DataColumn In dtb.Columns
+                        col.ColumnName = col.ColumnName.ToUpperInvariant()
+                    Next
+                    Return intCount
                 End Using
             End Using
         End Function
