@@ -446,7 +446,7 @@ Partial Public Class frmH0301NS
             '仕入先情報
             .txtSiire.Text = gobjHACY.mudtKey.intSIIRE.ToString
             If Not fncGetSiireInfo(gobjHACY.mudtKey.intSIIRE) Then
-                strMSG = XmlSIIRE & "情報 なし"
+                strMSG = mXml画面定義.XmlSIIRE & "情報 なし"
             End If
 
             '発注伝票時点の処理

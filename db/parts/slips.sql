@@ -1,0 +1,171 @@
+-- 仕入伝票・発注伝票・原価変更の対象 (common/Slips: clsSITZ, clsHACY, clsDKIN_UPDATE)
+-- Dates are yyyymmdd, times hhmmss. DELDATE = 0 is a live row, otherwise the date it was deleted.
+
+-- 仕入伝票ヘッダ (one row per slip and SEQ; a change re-inserts the slip under a new SEQ)
+CREATE TABLE SITZT (
+  KAISYA integer NOT NULL,
+  S_DATE integer NOT NULL,
+  TENPO  integer NOT NULL,
+  KUBN   integer NOT NULL,
+  SIIRE  integer NOT NULL,
+  DDATE  integer NOT NULL,
+  DENP   integer NOT NULL,
+  SEQ    integer NOT NULL,
+  CYOUAI integer NOT NULL DEFAULT 0,
+  TNMTNO integer NOT NULL DEFAULT 0,
+  TANTO  bigint  NOT NULL DEFAULT 0,
+  GYO    integer NOT NULL DEFAULT 0,
+  TKOSU  numeric(13,2) NOT NULL DEFAULT 0,
+  TDKEI  numeric(13,2) NOT NULL DEFAULT 0,
+  TDKEIS numeric(13,2) NOT NULL DEFAULT 0,
+  TDKEIN numeric(13,2) NOT NULL DEFAULT 0,
+  TUKEI  numeric(13,2) NOT NULL DEFAULT 0,
+  TUKEIS numeric(13,2) NOT NULL DEFAULT 0,
+  TUKEIN numeric(13,2) NOT NULL DEFAULT 0,
+  SZEI_TAISYO_D numeric(13,2) NOT NULL DEFAULT 0,
+  SZEI_TAISYO_U numeric(13,2) NOT NULL DEFAULT 0,
+  SZEI_TAISYO_K numeric(13,2) NOT NULL DEFAULT 0,
+  UZEI_TAISYO_D numeric(13,2) NOT NULL DEFAULT 0,
+  UZEI_TAISYO_U numeric(13,2) NOT NULL DEFAULT 0,
+  HZEI_TAISYO_D numeric(13,2) NOT NULL DEFAULT 0,
+  HZEI_TAISYO_U numeric(13,2) NOT NULL DEFAULT 0,
+  NEBIKI  numeric(13,2) NOT NULL DEFAULT 0,
+  SORYO   numeric(13,2) NOT NULL DEFAULT 0,
+  TAXKIN  numeric(13,2) NOT NULL DEFAULT 0,
+  TAXKKIN numeric(13,2) NOT NULL DEFAULT 0,
+  ITAK    integer NOT NULL DEFAULT 0,
+  SKEI    numeric(13,2) NOT NULL DEFAULT 0,
+  TEGATA  bigint  NOT NULL DEFAULT 0,
+  TEDATE  integer NOT NULL DEFAULT 0,
+  TESURYO numeric(13,2) NOT NULL DEFAULT 0,
+  ZAN     bigint  NOT NULL DEFAULT 0,
+  TKKEI   numeric(13,2) NOT NULL DEFAULT 0,
+  TKKEIS  numeric(13,2) NOT NULL DEFAULT 0,
+  TKKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  TPKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  DENPR   integer NOT NULL DEFAULT 0,          -- 1 = still to print
+  MEMO    varchar(200) NOT NULL DEFAULT ' ',
+  DELDATE integer NOT NULL DEFAULT 0,
+  PGMID   varchar(20) NOT NULL DEFAULT ' ',
+  KOSDATE integer NOT NULL DEFAULT 0,
+  KOSTIME integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DDATE, DENP, SEQ)
+);
+
+-- 仕入伝票明細 (BGYO = 0: slip line GYO; BGYO > 0: component BGYO of the set on line GYO)
+CREATE TABLE SITZM (
+  KAISYA integer NOT NULL,
+  S_DATE integer NOT NULL,
+  TENPO  integer NOT NULL,
+  KUBN   integer NOT NULL,
+  SIIRE  integer NOT NULL,
+  DDATE  integer NOT NULL,
+  DENP   integer NOT NULL,
+  SEQ    integer NOT NULL,
+  GYO    integer NOT NULL,
+  BGYO   integer NOT NULL DEFAULT 0,
+  CYOUAI integer NOT NULL DEFAULT 0,
+  MKUBN  integer NOT NULL DEFAULT 0,
+  TANTO  bigint  NOT NULL DEFAULT 0,
+  MAKER  integer NOT NULL DEFAULT 0,
+  BUMON  integer NOT NULL DEFAULT 0,
+  JAN    bigint  NOT NULL DEFAULT 0,
+  TOKUBAI integer NOT NULL DEFAULT 0,
+  HAHOU  integer NOT NULL DEFAULT 0,
+  ITAK   integer NOT NULL DEFAULT 0,
+  TAXKUBN integer NOT NULL DEFAULT 0,
+  ZKOSIN integer NOT NULL DEFAULT 0,
+  NFLAG  integer NOT NULL DEFAULT 0,
+  KOSU   numeric(13,2) NOT NULL DEFAULT 0,
+  DKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  DKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  DKINN  numeric(13,2) NOT NULL DEFAULT 0,
+  UKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  UKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  UKINN  numeric(13,2) NOT NULL DEFAULT 0,
+  DKEI   numeric(13,2) NOT NULL DEFAULT 0,
+  DKEIS  numeric(13,2) NOT NULL DEFAULT 0,
+  DKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  UKEI   numeric(13,2) NOT NULL DEFAULT 0,
+  UKEIS  numeric(13,2) NOT NULL DEFAULT 0,
+  UKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  KKEI   numeric(13,2) NOT NULL DEFAULT 0,
+  KKEIS  numeric(13,2) NOT NULL DEFAULT 0,
+  KKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  PKEIN  numeric(13,2) NOT NULL DEFAULT 0,
+  NDATE  integer NOT NULL DEFAULT 0,
+  HSDATE integer NOT NULL DEFAULT 0,           -- link to the order line (HACYM)
+  HDENP  integer NOT NULL DEFAULT 0,
+  HGYO   integer NOT NULL DEFAULT 0,
+  DELDATE integer NOT NULL DEFAULT 0,
+  PGMID   varchar(20) NOT NULL DEFAULT ' ',
+  KOSDATE integer NOT NULL DEFAULT 0,
+  KOSTIME integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DDATE, DENP, SEQ, GYO, BGYO)
+);
+
+-- 発注伝票ヘッダ / 明細 (KUBN 1)
+CREATE TABLE HACYT (
+  KAISYA integer NOT NULL,
+  S_DATE integer NOT NULL,
+  TENPO  integer NOT NULL,
+  KUBN   integer NOT NULL,
+  SIIRE  integer NOT NULL,
+  DENP   integer NOT NULL,
+  TANTO  bigint  NOT NULL DEFAULT 0,
+  DELDATE integer NOT NULL DEFAULT 0,
+  PGMID   varchar(20) NOT NULL DEFAULT ' ',
+  KOSDATE integer NOT NULL DEFAULT 0,
+  KOSTIME integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DENP)
+);
+
+CREATE TABLE HACYM (
+  KAISYA integer NOT NULL,
+  S_DATE integer NOT NULL,
+  TENPO  integer NOT NULL,
+  KUBN   integer NOT NULL,
+  SIIRE  integer NOT NULL,
+  DENP   integer NOT NULL,
+  GYO    integer NOT NULL,
+  TANTO  bigint  NOT NULL DEFAULT 0,
+  MAKER  integer NOT NULL DEFAULT 0,
+  BUMON  integer NOT NULL DEFAULT 0,
+  JAN    bigint  NOT NULL DEFAULT 0,
+  HAHOU  integer NOT NULL DEFAULT 0,
+  ITAK   integer NOT NULL DEFAULT 0,
+  TAXKUBN integer NOT NULL DEFAULT 0,
+  DKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  DKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  UKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  UKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  KOSU   numeric(13,2) NOT NULL DEFAULT 0,
+  SIKOSU numeric(13,2) NOT NULL DEFAULT 0,     -- received so far
+  NDATE  integer NOT NULL DEFAULT 0,
+  SIDATE integer NOT NULL DEFAULT 0,
+  SIDENP integer NOT NULL DEFAULT 0,           -- purchase slip that received it (0 = none)
+  SIENDDATE integer NOT NULL DEFAULT 0,
+  MEMO1  varchar(200) NOT NULL DEFAULT ' ',
+  DELDATE integer NOT NULL DEFAULT 0,
+  KOSTANTO bigint NOT NULL DEFAULT 0,
+  PGMID   varchar(20) NOT NULL DEFAULT ' ',
+  KOSDATE integer NOT NULL DEFAULT 0,
+  KOSTIME integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DENP, GYO)
+);
+
+-- 原価変更 (FncDKIN_Update_Main) の対象: 移動・売上・取置・棚卸・在庫
+CREATE TABLE IDO (
+  KAISYA integer NOT NULL,
+  TENPO  integer NOT NULL,
+  DDATE  integer NOT NULL,
+  JAN    bigint  NOT NULL,
+  KOSU   numeric(13,2) NOT NULL DEFAULT 0,
+  DKIN   numeric(13,2) NOT NULL DEFAULT 0,
+  DKINS  numeric(13,2) NOT NULL DEFAULT 0,
+  DKINN  numeric(13,2) NOT NULL DEFAULT 0
+);
+CREATE TABLE URIAGE  (LIKE IDO);
+CREATE TABLE TORIOKI (LIKE IDO);
+CREATE TABLE TANA    (LIKE IDO);
+CREATE TABLE ZAIKO   (LIKE IDO);
