@@ -8,7 +8,9 @@ Imports Xunit
 '--- 共通設定・接続・採番 (clsCommDB) と Oracle の SQL の読み替え
 Public Class CommDBTests
 
-    Public Const C_CONNECT As String = "Host=127.0.0.1;Port=5432;Database=h0302ns;Username=postgres"
+    ' The database is h0302ns, or the one that H0302NS_DB names (as db/pg).
+    Public Shared ReadOnly C_CONNECT As String = "Host=127.0.0.1;Port=5432;Username=postgres;Database=" & _
+        If(Environment.GetEnvironmentVariable("H0302NS_DB"), "h0302ns")
 
     Private Function fncNewCommDB(ByVal strDir As String) As clsCommDB.mclsCommDB
         Directory.CreateDirectory(Path.Combine(strDir, "INI"))

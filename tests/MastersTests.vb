@@ -5,7 +5,7 @@ Imports Xunit
 Public Class MastersTests
     Implements IDisposable
 
-    Private Const C_CONNECT As String = "Host=127.0.0.1;Port=5432;Database=h0302ns;Username=postgres"
+    Private ReadOnly C_CONNECT As String = CommDBTests.C_CONNECT
     Private Shared ReadOnly sTABLE() As String = {"SYOHN", "SIIRE", "TANTO", "BUMON", "SETMF", "SYSTM", "SNAME", "EOSCD"}
 
     Private mcnn As New OracleConnection(C_CONNECT)

@@ -9,7 +9,7 @@ Public Class SlipsTests
     Implements IDisposable
 
     Private Const C_KAISYA As Integer = 901
-    Private ReadOnly mcnn As New OracleConnection("Host=127.0.0.1;Port=5432;Database=h0302ns;Username=postgres")
+    Private ReadOnly mcnn As New OracleConnection(CommDBTests.C_CONNECT)
 
     Public Sub New()
         mcnn.Open()

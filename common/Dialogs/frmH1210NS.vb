@@ -12,7 +12,6 @@ Namespace H1210NS
         Public glngInJan As Long
 
         Private mobjCommDB As clsCommDB.mclsCommDB
-        Private mstrPGMID As String
 
         Private txtJAN As TextBox
         Private txtNM As TextBox
@@ -27,7 +26,6 @@ Namespace H1210NS
 
         Public Sub New(ByVal objCommDB As clsCommDB.mclsCommDB, ByVal strPGMID As String)
             mobjCommDB = objCommDB
-            mstrPGMID = strPGMID
             Me.Text = "商品マスタ登録"
             Me.StartPosition = FormStartPosition.CenterParent
             Me.Size = New Size(360, 330)
@@ -76,7 +74,7 @@ Namespace H1210NS
         Public Function fncSave(ByVal lngJAN As Long, ByVal strNM As String, ByVal intBUMON As Integer, ByVal intSIIRE As Integer, _
                                 ByVal decDKIN As Decimal, ByVal decDKINS As Decimal, ByVal decUKIN As Decimal, ByVal decUKINS As Decimal) As Boolean
             Return fncSaveSyohn(mobjCommDB.mcnnMate, mobjCommDB.Xml初期設定.Xml会社, fncTenpo(), lngJAN, strNM, intBUMON, intSIIRE, 0, _
-                                decDKIN, decDKINS, decUKIN, decUKINS, mstrPGMID)
+                                decDKIN, decDKINS, decUKIN, decUKINS)
         End Function
 
         Protected Overrides Sub OnLoad(ByVal e As EventArgs)

@@ -94,10 +94,10 @@ Namespace frmMASTER_GET
 
         '*****************************************************************************************************
         'NAME           : fncGetList
-        'FUNCTION       : mintInMaster のマスターを会社・コード範囲 (条件１) で読み、CD・NM をコード順に返す
+        'FUNCTION       : mintInMaster の生きている (DELDATE = 0) マスターを会社・コード範囲 (条件１) で読み、CD・NM をコード順に返す
         '*****************************************************************************************************
         Public Function fncGetList() As DataTable
-            Dim strSQL As String = "SELECT CD, NM FROM " & fncTableName(mintInMaster) & " WHERE KAISYA = :KAISYA"
+            Dim strSQL As String = "SELECT CD, NM FROM " & fncTableName(mintInMaster) & " WHERE KAISYA = :KAISYA AND DELDATE = 0"
             Dim lstPrm As New List(Of Object) From {":KAISYA", mintInKaisya}
             If mblnInCond1_Flag Then
                 strSQL &= " AND CD BETWEEN :CD_FROM AND :CD_TO"

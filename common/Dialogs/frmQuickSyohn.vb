@@ -130,7 +130,7 @@ Namespace FrmSyohn_Quick
             End If
             For Each intTenpo As Integer In lstTenpo
                 If Not fncSaveSyohn(CommDB.mcnnMate, CommDB.Xml初期設定.Xml会社, intTenpo, glngInCD, strNM, intBUMON, intSIIRE, gintInMaker, _
-                                    decDKIN, decDKINS, decUKIN, decUKINS, gstrInPGMID) Then Return False
+                                    decDKIN, decDKINS, decUKIN, decUKINS) Then Return False
             Next
             gblnOutFlag = True
             Return True

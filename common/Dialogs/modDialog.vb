@@ -43,19 +43,18 @@ Friend Module modDialog
         lstPrm.Add(objValue)
     End Sub
 
-    '--- 商品マスタ (SYOHN) の１行を書く (あれば更新、無ければ追加)
+    '--- 商品マスタ (SYOHN) の１行を書く (あれば更新、無ければ追加。メーカーは追加のときだけ)
     Friend Function fncSaveSyohn(ByVal cnn As OracleConnection, ByVal intKaisya As Integer, ByVal intTenpo As Integer, ByVal lngCD As Long, _
                                  ByVal strNM As String, ByVal intBUMON As Integer, ByVal intSIIRE As Integer, ByVal intMAKER As Integer, _
-                                 ByVal decDKIN As Decimal, ByVal decDKINS As Decimal, ByVal decUKIN As Decimal, ByVal decUKINS As Decimal, _
-                                 ByVal strPGMID As String) As Boolean
+                                 ByVal decDKIN As Decimal, ByVal decDKINS As Decimal, ByVal decUKIN As Decimal, ByVal decUKINS As Decimal) As Boolean
         Dim prm() As Object = {":KAISYA", intKaisya, ":TENPO", intTenpo, ":CD", lngCD, ":NM", strNM, ":BUMON", intBUMON, _
                                ":SIIRE", intSIIRE, ":MAKER", intMAKER, ":DKIN", decDKIN, ":DKINS", decDKINS, _
-                               ":UKIN", decUKIN, ":UKINS", decUKINS, ":PGMID", strPGMID}
-        Dim strSet As String = "NM = :NM, BUMON = :BUMON, SIIRE = :SIIRE, MAKER = :MAKER, DKIN = :DKIN, DKINS = :DKINS," & _
-                               " UKIN = :UKIN, UKINS = :UKINS, PGMID = :PGMID, DELDATE = 0"
+                               ":UKIN", decUKIN, ":UKINS", decUKINS}
+        Dim strSet As String = "NM = :NM, BUMON = :BUMON, SIIRE = :SIIRE, DKIN = :DKIN, DKINS = :DKINS," & _
+                               " UKIN = :UKIN, UKINS = :UKINS, DELDATE = 0"
         If fncExec(cnn, "UPDATE SYOHN SET " & strSet & " WHERE KAISYA = :KAISYA AND TENPO = :TENPO AND CD = :CD", prm) > 0 Then Return True
-        Return fncExec(cnn, "INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, BUMON, SIIRE, MAKER, SIRTAX, DKIN, DKINS, UKIN, UKINS, PGMID, DELDATE)" & _
-                            " VALUES (:KAISYA, :TENPO, :CD, :NM, :BUMON, :SIIRE, :MAKER, 9, :DKIN, :DKINS, :UKIN, :UKINS, :PGMID, 0)", prm) = 1
+        Return fncExec(cnn, "INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, BUMON, SIIRE, MAKER, SIRTAX, DKIN, DKINS, UKIN, UKINS, DELDATE)" & _
+                            " VALUES (:KAISYA, :TENPO, :CD, :NM, :BUMON, :SIIRE, :MAKER, 9, :DKIN, :DKINS, :UKIN, :UKINS, 0)", prm) = 1
     End Function
 
     '--- 一覧 (読取専用・行選択) を作って frm に置く (先に置いた物ほど後から詰める)
