@@ -552,7 +552,7 @@ Partial Public Class frmH0302NS
         End If
 
         txtTyouai.Text = gobjSITZ.mudtKey.intCYOUAI.ToString
-        lblTyouaiNM.Text = fncGetNM_MyTable(gdtbSIIRE, gobjSITZ.mudtKey.intCYOUAI)
+        lblTyouaiNM.Text = fncGetNM_MyTable(gdtbTYOUAI, gobjSITZ.mudtKey.intCYOUAI)
 
         '空白ではないのに、かつ未登録の時、背景色を変える
         If txtTyouai.Text <> "0" And lblTyouaiNM.Text = "未登録" Then

@@ -134,6 +134,7 @@ Public Class frm未入荷選択
 
     '--- 既に明細にある発注行か (発注日・伝票番号・行)
     Private Function fncInMeisai(ByVal dr As DataRow) As Boolean
+        If gudtHACY_Key Is Nothing OrElse gudtHACY_M Is Nothing Then Return False
         For intX As Integer = 1 To mMrs.RowCount
             If intX > UBound(gudtHACY_Key) OrElse intX > UBound(gudtHACY_M) Then Exit For
             If gudtHACY_Key(intX).intS_DATE = CInt(dr("S_DATE")) _

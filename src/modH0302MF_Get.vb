@@ -32,7 +32,7 @@ Module modH0302MF_Get
     Public gstrMsg税区分不正 As String = "税区分が正しくありません。"
     Public gstrMsg仕入先不一致 As String = "仕入先が違う商品です。よろしいですか？"
 
-    Public Const C_未登録 As String = "未登録"
+    Private Const C_未登録 As String = "未登録"
 
 #Region "マスター一覧"
 
