@@ -965,6 +965,7 @@ Friend Module modH0302NS
 
         If blnMonitor = True Then
             Report = New rptMonitor
+            Report.DataSource = gdtbMonitor
         Else
 
             ' When gint返品DDATE (option 272) is 1, slips print on rptISIMARU instead of

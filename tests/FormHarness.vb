@@ -21,6 +21,8 @@ Public Module FormHarness
 
     '--- モーダル画面への応答
     Private Sub mtmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mtmrAnswer.Tick
+        ' A form shown again (default instances, gFrmMs_Get) is answered again once it has closed.
+        mlstSeen.RemoveAll(Function(f) f.IsDisposed OrElse Not f.Visible)
         Dim lstForm As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
         lstForm.Reverse()
         For Each frm As Form In lstForm
