@@ -21,6 +21,7 @@ Public Module FormHarness
 
     '--- モーダル画面への応答
     Private Sub mtmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mtmrAnswer.Tick
+        mlstSeen.RemoveAll(Function(f) Not f.Visible)       'closed forms (a form shown again is new)
         Dim lstForm As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
         lstForm.Reverse()
         For Each frm As Form In lstForm
@@ -31,7 +32,10 @@ Public Module FormHarness
                     glstMsg.Add(CStr(fld.GetValue(frm)))
                     frm.DialogResult = If(gqueMsgAnswer.Count > 0, gqueMsgAnswer.Dequeue(), DialogResult.Yes)
                 ElseIf gqueForm.Count > 0 Then
-                    gqueForm.Dequeue()(frm)
+                    ' Run outside the Tick (Mono fires no Tick while one runs), so the modal forms
+                    ' the action opens are answered too.
+                    Dim act As Action(Of Form) = gqueForm.Dequeue()
+                    frm.BeginInvoke(Sub() act(frm))
                 Else
                     frm.DialogResult = DialogResult.Cancel
                 End If
