@@ -33,7 +33,10 @@ Public Module FormHarness
                     glstMsg.Add(CStr(fld.GetValue(frm)))
                     frm.DialogResult = If(gqueMsgAnswer.Count > 0, gqueMsgAnswer.Dequeue(), DialogResult.Yes)
                 ElseIf gqueForm.Count > 0 Then
-                    gqueForm.Dequeue()(frm)
+                    ' Run outside the Tick (Mono fires no Tick while one runs), so the modal forms
+                    ' the action opens are answered too.
+                    Dim act As Action(Of Form) = gqueForm.Dequeue()
+                    frm.BeginInvoke(Sub() act(frm))
                 Else
                     frm.DialogResult = DialogResult.Cancel
                 End If
