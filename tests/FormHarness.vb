@@ -22,6 +22,8 @@ Public Module FormHarness
     '--- モーダル画面への応答
     Private Sub mtmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mtmrAnswer.Tick
         Dim lstForm As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
+        ' A dialog used again (one instance shown many times) is answered again.
+        mlstSeen.RemoveAll(Function(f) Not f.Visible)
         lstForm.Reverse()
         For Each frm As Form In lstForm
             If frm.Modal AndAlso frm.Visible AndAlso Not mlstSeen.Contains(frm) Then

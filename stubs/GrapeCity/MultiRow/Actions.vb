@@ -80,6 +80,18 @@ Namespace GrapeCity.Win.MultiRow
             MyBase.OnValidating(e)
         End Sub
 
+        ' .NET と同じく、打った文字を読む時に値にする (Mono の Value は打った文字を読まない)
+        Public Shadows Property Value As Decimal
+            Get
+                Dim decValue As Decimal
+                If Decimal.TryParse(Me.Text.Replace(",", "").Trim, decValue) Then Return Math.Min(Math.Max(decValue, Minimum), Maximum)
+                Return MyBase.Value
+            End Get
+            Set(value As Decimal)
+                MyBase.Value = value
+            End Set
+        End Property
+
         ' ホイールで値を変えない
         Protected Overrides Sub OnMouseWheel(e As MouseEventArgs)
         End Sub

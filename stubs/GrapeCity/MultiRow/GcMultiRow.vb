@@ -280,11 +280,11 @@ Namespace GrapeCity.Win.MultiRow
         End Function
 
         ' 現在セルを移す。編集中のセルは先に検証する (取消なら False)
-        Friend Function fncMoveTo(intRow As Integer, intCol As Integer, blnClick As Boolean) As Boolean
+        Friend Function fncMoveTo(intRow As Integer, intCol As Integer, blnClick As Boolean, Optional blnValidated As Boolean = False) As Boolean
             Dim blnFocus As Boolean
 
             If intRow = mintRow AndAlso intCol = mintCol Then Return True
-            If Not fncValidateEdit() Then Return False
+            If Not blnValidated AndAlso Not fncValidateEdit() Then Return False
             If mintRow >= 0 AndAlso mintRow < mlstRows.Count Then
                 RaiseEvent CellLeave(Me, New CellEventArgs(mintRow, mintCol, mlstRows(mintRow).Cells(mintCol).Name))
             End If
@@ -416,12 +416,11 @@ Namespace GrapeCity.Win.MultiRow
                 Case clsMove.enmMove.FirstCell
                     Call subFindForward(0, -1, intRow, intCol)
                 Case clsMove.enmMove.NextCell
-                    Call subFindForward(mintRow, mintCol, intRow, intCol)
+                    ' 次のセルは検証の後で探す (検証が行のセルの選択可否を変える: 商品行は部門へ行かない)
+                    If Not fncValidateEdit() Then Exit Sub
                     ' 最後のセルなら移らず、検証と確定だけ行う
-                    If intRow < 0 Then
-                        Call fncValidateEdit()
-                        Exit Sub
-                    End If
+                    Call subFindForward(mintRow, mintCol, intRow, intCol)
+                    If intRow < 0 Then Exit Sub
                 Case clsMove.enmMove.PreviousCell
                     For intC = mintCol - 1 To 0 Step -1
                         If fncSelectable(mintRow, intC) Then
@@ -456,7 +455,7 @@ Namespace GrapeCity.Win.MultiRow
                     Next
             End Select
             If intRow < 0 OrElse intCol < 0 Then Exit Sub
-            Call fncMoveTo(intRow, intCol, blnClick)
+            Call fncMoveTo(intRow, intCol, blnClick, enmMove = clsMove.enmMove.NextCell)
         End Sub
 
         ' (intRow, intCol) の次の選択可能セル (行を折り返す)

@@ -1,0 +1,130 @@
+Imports System.Reflection
+Imports Xunit
+
+'--- frmH0302NS (仕入入力) の明細の検索・EOS・簡易登録、F10 / Shift+F7 / Shift+F5、原価変更
+Public Class MainGridToolTests
+
+    '--- subSeed に加えて EOS コードとその他名 (オプション) の行を入れる
+    Private Shared Sub subSeedTool(ByVal ParamArray intOption() As Integer)
+        Call subSeed()
+        fncSQL("DELETE FROM EOSCD WHERE KAISYA = 1; DELETE FROM SYOHN WHERE KAISYA = 1 AND CD = 4901111111118; " & _
+               "INSERT INTO EOSCD (KAISYA, TENPO, SIIRE, EOSCD, JAN) VALUES (1, 1, 10, 12345, 4901234567894)")
+        For Each intSub As Integer In intOption
+            fncSQL("INSERT INTO SNAME (KAISYA, MAIN, SUB, VALUE1) VALUES (1, 999, " & intSub & ", 1)")
+        Next
+    End Sub
+
+    '--- 仕入先 10・伝票番号を入れて明細へ
+    Private Shared Function fncOpenSlip(ByVal intDenp As Integer) As frmH0302NS
+        Dim frm As frmH0302NS = fncOpenMain()
+        Call subType(frm.txtSiire, "10")
+        frm.txtDenp.Text = intDenp.ToString
+        Call subPress(frm.txtDenp, Keys.Enter)
+        Return frm
+    End Function
+
+    '--- ダイアログの非公開フィールド (WithEvents は "_" 付き)
+    Private Shared Function fncField(ByVal frm As Form, ByVal strName As String) As Object
+        Const C_FLAG As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Return If(frm.GetType.GetField(strName, C_FLAG), frm.GetType.GetField("_" & strName, C_FLAG)).GetValue(frm)
+    End Function
+
+    Private Shared Sub subClick(ByVal frm As Form, ByVal strText As String)
+        Dim btn As Button = fncAll(frm).OfType(Of Button).First(Function(b) b.Text = strText)
+        btn.PerformClick()
+    End Sub
+
+    Private Shared Function fncAll(ByVal ctl As Control) As IEnumerable(Of Control)
+        Return ctl.Controls.Cast(Of Control).SelectMany(Function(c) (New Control() {c}).Concat(fncAll(c)))
+    End Function
+
+    '--- 一覧ダイアログで strCol = strValue の行を選んで ＯＫ
+    Private Shared Function fncPick(ByVal strCol As String, ByVal strValue As String) As Action(Of Form)
+        Return Sub(frm)
+                   Dim grd As DataGridView = fncAll(frm).OfType(Of DataGridView).First
+                   If grd.Rows.Count = 0 Then Call subClick(frm, "検索")
+                   Dim row As DataGridViewRow = grd.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells(strCol).Value.ToString = strValue)
+                   grd.CurrentCell = row.Cells(0)
+                   grd.ClearSelection()
+                   row.Selected = True
+                   Call subClick(frm, "ＯＫ")
+               End Sub
+    End Function
+
+    '--- 明細のセルへ移る
+    Private Shared Sub subGoCell(ByVal frm As frmH0302NS, ByVal intRow As Integer, ByVal strCell As String)
+        frm.mrsMeisai.Focus()
+        frm.mrsMeisai.CurrentCellPosition = New GrapeCity.Win.MultiRow.CellPosition(intRow, strCell)
+        Call subPump(20)
+    End Sub
+
+    <Fact>
+    Public Sub Grid_SearchEosAndQuickRegistration_FillLines()
+        Call subSeedTool()
+        Dim frm As frmH0302NS = fncOpenSlip(6001)
+        Try
+            '--- Home: 商品検索で選んだ商品が行に入る
+            Call subGoCell(frm, 0, "JAN")
+            gqueForm.Enqueue(fncPick("CD", "4909999999996"))
+            Call subPress(frm.mrsMeisai.EditingControl, Keys.Home)
+            Assert.Equal("コップ", frm.mrsMeisai(0, "JAN_NM").Value)
+            Call subTypeCell(frm.mrsMeisai, 0, "KOSU", "1")
+
+            '--- 部門行でダブルクリック: 部門一覧
+            Call subTypeCell(frm.mrsMeisai, 1, "JAN", "0")
+            Call subGoCell(frm, 1, "BUMON")
+            gqueForm.Enqueue(fncPick("CD", "2"))
+            GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.mrsMeisai.EditingControl, New Object() {EventArgs.Empty})
+            Call subPump(50)
+            Assert.Equal(2D, CDec(frm.mrsMeisai(1, "BUMON").Value))
+            Call subTypeCell(frm.mrsMeisai, 1, "KOSU", "1")
+            Call subTypeCell(frm.mrsMeisai, 1, "DKIN", "10")
+
+            '--- "+": EOS コード → JAN
+            Call subGoCell(frm, 2, "JAN")
+            frm.mrsMeisai.EditingControl.Text = "12345"
+            Call subPress(frm.mrsMeisai.EditingControl, Keys.Add)
+            Assert.Equal(4901234567894D, CDec(frm.mrsMeisai(2, "JAN").Value))
+            Assert.Equal("りんごジュース", frm.mrsMeisai(2, "JAN_NM").Value)
+            Assert.Equal("EOSｺｰﾄﾞ: 12345", frm.mrsMeisai(2, "EOS").Value)
+            Call subTypeCell(frm.mrsMeisai, 2, "KOSU", "1")
+
+            '--- 未登録の商品: 簡易登録して行を埋める
+            gqueForm.Enqueue(Sub(f)
+                                 CType(fncField(f, "txtNM"), TextBox).Text = "新茶"
+                                 CType(fncField(f, "txtBUMON"), TextBox).Text = "1"
+                                 CType(fncField(f, "txtDKIN"), TextBox).Text = "70"
+                                 Call subClick(f, "登録")
+                             End Sub)
+            Call subTypeCell(frm.mrsMeisai, 3, "JAN", "4901111111118")
+            Assert.Equal("新茶", frm.mrsMeisai(3, "JAN_NM").Value)
+            Assert.Equal("食品", frm.mrsMeisai(3, "BUMON_NM").Value)
+            Assert.Equal(70D, fncDec("SELECT DKIN FROM SYOHN WHERE KAISYA = 1 AND TENPO = 1 AND CD = 4901111111118"))
+            Call subTypeCell(frm.mrsMeisai, 3, "KOSU", "2")
+
+            Call subKey(frm, 12)
+            Assert.Empty(glstMsg)
+            Assert.Equal("4909999999996,0,4901234567894,4901111111118", String.Join(",", _
+                fncCol("SELECT JAN FROM SITZM WHERE KAISYA = 1 AND DENP = 6001 ORDER BY GYO")))
+            Assert.Equal("2,2,1,1", String.Join(",", fncCol("SELECT BUMON FROM SITZM WHERE KAISYA = 1 AND DENP = 6001 ORDER BY GYO")))
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    Private Shared Function fncCol(ByVal strSQL As String) As List(Of String)
+        Dim lst As New List(Of String)
+        Using cnn As New Oracle.DataAccess.Client.OracleConnection(CommDBTests.C_CONNECT)
+            cnn.Open()
+            Dim dtb As New DataTable
+            Using da As New Oracle.DataAccess.Client.OracleDataAdapter(strSQL, cnn)
+                da.Fill(dtb)
+            End Using
+            For Each row As DataRow In dtb.Rows
+                lst.Add(row(0).ToString)
+            Next
+        End Using
+        Return lst
+    End Function
+
+End Class
