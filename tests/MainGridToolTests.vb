@@ -51,6 +51,14 @@ Public Class MainGridToolTests
                End Sub
     End Function
 
+    '--- Shift を押したまま F キー (Shift だけの KeyDown で F キー欄が Shift ページになる)
+    Private Shared Sub subShiftKey(ByVal frm As Form, ByVal intKey As Integer)
+        Dim mtd As MethodInfo = GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance)
+        mtd.Invoke(frm, New Object() {New KeyEventArgs(Keys.ShiftKey Or Keys.Shift)})
+        Call subKey(frm, intKey)
+        GetType(Control).GetMethod("OnKeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {New KeyEventArgs(Keys.ShiftKey)})
+    End Sub
+
     '--- 明細のセルへ移る
     Private Shared Sub subGoCell(ByVal frm As frmH0302NS, ByVal intRow As Integer, ByVal strCell As String)
         frm.mrsMeisai.Focus()
@@ -107,6 +115,44 @@ Public Class MainGridToolTests
             Assert.Equal("4909999999996,0,4901234567894,4901111111118", String.Join(",", _
                 fncCol("SELECT JAN FROM SITZM WHERE KAISYA = 1 AND DENP = 6001 ORDER BY GYO")))
             Assert.Equal("2,2,1,1", String.Join(",", fncCol("SELECT BUMON FROM SITZM WHERE KAISYA = 1 AND DENP = 6001 ORDER BY GYO")))
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub F10AndShiftF7_OpenProductEntryAndPurchaseHistoryOfTheLine()
+        Call subSeedTool(58)
+        ' 以前の仕入 2 伝票 (5901 は別の商品、5902 は削除済み)
+        fncSQL("INSERT INTO SITZT (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DDATE, DENP, SEQ, DELDATE) VALUES " & _
+               " (1, 20240110, 1, 1, 10, 20240110, 5900, 1, 0), (1, 20240111, 1, 1, 10, 20240111, 5901, 1, 0), (1, 20240112, 1, 1, 10, 20240112, 5902, 1, 20240113); " & _
+               "INSERT INTO SITZM (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DDATE, DENP, SEQ, GYO, JAN, KOSU, DKIN, DELDATE) VALUES " & _
+               " (1, 20240110, 1, 1, 10, 20240110, 5900, 1, 1, 4901234567894, 5, 98, 0), (1, 20240111, 1, 1, 10, 20240111, 5901, 1, 1, 4909999999996, 1, 50, 0)," & _
+               " (1, 20240112, 1, 1, 10, 20240112, 5902, 1, 1, 4901234567894, 9, 99, 20240113)")
+        Dim frm As frmH0302NS = fncOpenSlip(6101)
+        Try
+            Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901234567894")
+            Call subTypeCell(frm.mrsMeisai, 0, "KOSU", "3")
+
+            '--- Shift+F7: 今の行の商品の仕入履歴
+            Dim strDenp As String = ""
+            gqueForm.Enqueue(Sub(f)
+                                 Dim grd As DataGridView = fncAll(f).OfType(Of DataGridView).First
+                                 strDenp = String.Join(",", grd.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("DENP").Value.ToString))
+                                 f.DialogResult = DialogResult.Cancel
+                             End Sub)
+            Call subShiftKey(frm, 19)
+            Assert.Equal("5900", strDenp)
+
+            '--- F10: 商品マスタ登録がその商品で開く
+            Dim strNM As String = ""
+            gqueForm.Enqueue(Sub(f)
+                                 strNM = CType(fncField(f, "txtJAN"), TextBox).Text & " " & CType(fncField(f, "txtNM"), TextBox).Text
+                                 f.DialogResult = DialogResult.Cancel
+                             End Sub)
+            Call subKey(frm, 10)
+            Assert.Equal("4901234567894 りんごジュース", strNM)
+            Assert.Empty(glstMsg)
         Finally
             frm.Close()
         End Try
