@@ -158,6 +158,66 @@ Public Class MainGridToolTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ShiftF5_ItemSettingsAreSavedAndApplied()
+        Call subSeedTool()
+        Dim strXml As String = IO.Path.Combine(Application.StartupPath, "INI", "H0302NS_仕入入力.xml")
+        Dim bytOld() As Byte = IO.File.ReadAllBytes(strXml)
+        Dim frm As frmH0302NS = fncOpenMain()
+        Try
+            Assert.True(frm.chkItaku.Visible)
+            gqueForm.Enqueue(Sub(f)
+                                 Dim dtb As DataTable = CType(CType(fncField(f, "dgv項目"), DataGridView).DataSource, DataTable)
+                                 dtb.Select("No = 9")(0)("初期値") = "定期便"        ' 備考の初期値
+                                 dtb.Select("No = 3")(0)("レベル") = 0               ' 委託仕入を隠す
+                                 Call subClick(f, "ＯＫ")
+                             End Sub)
+            Call subShiftKey(frm, 17)
+            Assert.Equal(0, gqueForm.Count)
+            Assert.Equal("定期便", frm.txtBiko.Text)
+            Assert.False(frm.chkItaku.Visible)
+            Dim strSaved As String = IO.File.ReadAllText(strXml)
+            Assert.Contains("<Xml備考>備考 :,0001,0001,0006,0001,00000,     定期便,", strSaved)
+            Assert.Contains("<Xml委託仕入>委託仕入,0000,", strSaved)
+        Finally
+            frm.Close()
+            IO.File.WriteAllBytes(strXml, bytOld)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CostChange_F12AppliesNewCostToMovesInTheDateRangeOnly()
+        Call subSeedTool(307)
+        fncSQL("DELETE FROM IDO WHERE KAISYA = 1; INSERT INTO IDO (KAISYA, TENPO, DDATE, JAN, KOSU, DKIN) VALUES " & _
+               " (1, 1, 20240110, 4901234567894, 1, 100), (1, 1, 20240301, 4901234567894, 1, 100), (1, 1, 20240110, 4909999999996, 1, 50)")
+        Dim frm As frmH0302NS = fncOpenMain()
+        Try
+            Call subType(frm.txtSiire, "10")
+            Assert.True(frm.chk原価変更.Visible)
+            gqueForm.Enqueue(Sub(f)
+                                 CType(fncField(f, "dtpStart"), DateTimePicker).Value = New Date(2024, 1, 1)
+                                 CType(fncField(f, "dtpEnd"), DateTimePicker).Value = New Date(2024, 1, 31)
+                                 Call subClick(f, "OK")
+                             End Sub)
+            frm.chk原価変更.Checked = True
+            Call subPump(50)
+            Assert.Equal("2024/01/01", frm.lbl原価DateStart.Text)
+            Assert.Equal("2024/01/31", frm.lbl原価DateEnd.Text)
+            frm.txtDenp.Text = "6201"
+            Call subPress(frm.txtDenp, Keys.Enter)
+            Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901234567894")
+            Call subTypeCell(frm.mrsMeisai, 0, "KOSU", "2")
+            Call subTypeCell(frm.mrsMeisai, 0, "DKIN", "120")
+            Call subKey(frm, 12)
+            Assert.Empty(glstMsg)
+            Assert.Equal("20240110:120.00,20240301:100.00", String.Join(",", _
+                fncCol("SELECT DDATE || ':' || DKIN FROM IDO WHERE KAISYA = 1 AND JAN = 4901234567894 ORDER BY DDATE")))
+            Assert.Equal(50D, fncDec("SELECT DKIN FROM IDO WHERE KAISYA = 1 AND JAN = 4909999999996"))
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
     Private Shared Function fncCol(ByVal strSQL As String) As List(Of String)
         Dim lst As New List(Of String)
         Using cnn As New Oracle.DataAccess.Client.OracleConnection(CommDBTests.C_CONNECT)
