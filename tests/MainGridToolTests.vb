@@ -121,6 +121,46 @@ Public Class MainGridToolTests
     End Sub
 
     <Fact>
+    Public Sub Grid_UnknownEosCodeAndCancelledRegistration_AreRefused()
+        Call subSeedTool()
+        Dim frm As frmH0302NS = fncOpenSlip(6002)
+        Try
+            Call subGoCell(frm, 0, "JAN")
+            frm.mrsMeisai.EditingControl.Text = "99999"
+            Call subPress(frm.mrsMeisai.EditingControl, Keys.Add)
+            Assert.Equal({"このＥＯＳコードはありません"}, glstMsg)
+            Assert.Equal("", frm.mrsMeisai(0, "EOS").Value & "")
+
+            '--- 簡易登録を取り消すと行は入らず、商品も増えない
+            Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901111111118")
+            Assert.Equal("JAN", frm.mrsMeisai.CurrentCell.Name)
+            Assert.Equal("", frm.mrsMeisai(0, "JAN_NM").Value & "")
+            Assert.Equal(0D, fncDec("SELECT COUNT(*) FROM SYOHN WHERE KAISYA = 1 AND CD = 4901111111118"))
+            Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901234567894")       ' 閉じられるように直す
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WithProductEntryOption_UnregisteredCodeIsRefusedWithoutQuickRegistration()
+        Call subSeedTool(58)
+        Dim frm As frmH0302NS = fncOpenSlip(6003)
+        Try
+            gqueForm.Enqueue(Sub(f)
+                                 glstMsg.Add("opened " & f.Text)
+                                 f.DialogResult = DialogResult.Cancel
+                             End Sub)
+            Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901111111118")
+            Assert.Equal({"商品 未登録"}, glstMsg)
+            Assert.Equal("JAN", frm.mrsMeisai.CurrentCell.Name)
+            Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901234567894")
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub F10AndShiftF7_OpenProductEntryAndPurchaseHistoryOfTheLine()
         Call subSeedTool(58)
         ' 以前の仕入 2 伝票 (5901 は別の商品、5902 は削除済み)
