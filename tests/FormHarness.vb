@@ -24,8 +24,6 @@ Public Module FormHarness
         ' A form shown again (default instances, gFrmMs_Get) is answered again once it has closed.
         mlstSeen.RemoveAll(Function(f) f.IsDisposed OrElse Not f.Visible)
         Dim lstForm As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
-        ' A dialog used again (one instance shown many times) is answered again.
-        mlstSeen.RemoveAll(Function(f) Not f.Visible)
         lstForm.Reverse()
         For Each frm As Form In lstForm
             If frm.Modal AndAlso frm.Visible AndAlso Not mlstSeen.Contains(frm) Then
