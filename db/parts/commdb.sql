@@ -1,7 +1,0 @@
--- 伝票番号の採番 (pfcGetSirtzSEQ_999)
-CREATE TABLE SEQMF (
-  KAISYA integer NOT NULL,
-  SEQID  integer NOT NULL,
-  SEQNO  integer NOT NULL DEFAULT 0,
-  PRIMARY KEY (KAISYA, SEQID)
-);
