@@ -21,6 +21,8 @@ Public Module FormHarness
 
     '--- モーダル画面への応答
     Private Sub mtmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mtmrAnswer.Tick
+        ' 閉じた画面は忘れる (使い回すダイアログは開くたびに応答する)
+        mlstSeen.RemoveAll(Function(f) Not f.Visible)
         Dim lstForm As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
         lstForm.Reverse()
         For Each frm As Form In lstForm
