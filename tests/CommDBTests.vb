@@ -72,7 +72,7 @@ Public Class CommDBTests
                 cmd.CommandText = "CREATE TEMP TABLE TA (X integer); CREATE TEMP TABLE TB (X integer, NM varchar(10)); " & _
                     "INSERT INTO TA VALUES (0), (5); INSERT INTO TB VALUES (5, 'five')"
                 cmd.ExecuteNonQuery()
-                cmd.CommandText = "SELECT NVL(B.NM, 'none') AS NM, DECODE(A.X, 0, 0, 1) AS FLG FROM TA A, TB B " & _
+                cmd.CommandText = "SELECT NVL(B.NM, 'none') AS NM, DECODE(A.X, 0, 0, 1) AS FLG, CAST(10 AS numeric(13,2)) AS KOSU FROM TA A, TB B " & _
                     "WHERE A.X = B.X(+) AND A.X >= :LOW ORDER BY A.X"
                 cmd.Parameters.Add(":LOW", 0)
                 Using dr As OracleDataReader = cmd.ExecuteReader()
@@ -81,6 +81,7 @@ Public Class CommDBTests
                     Assert.Equal(0, CInt(dr("FLG")))
                     Assert.True(dr.Read())
                     Assert.Equal("five", dr("NM"))
+                    Assert.Equal("10", dr("KOSU").ToString)
                     Assert.Equal(1, CInt(dr("FLG")))
                 End Using
             End Using

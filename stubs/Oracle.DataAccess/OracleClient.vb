@@ -156,7 +156,7 @@ Namespace Oracle.DataAccess.Client
 
         Public Function ExecuteScalar() As Object
             Using cmd As NpgsqlCommand = fncMakePg()
-                Return cmd.ExecuteScalar()
+                Return OracleSql.fncNumber(cmd.ExecuteScalar())
             End Using
         End Function
 
@@ -202,13 +202,13 @@ Namespace Oracle.DataAccess.Client
 
         Default Public ReadOnly Property Item(ByVal intIndex As Integer) As Object
             Get
-                Return mdr.GetValue(intIndex)
+                Return OracleSql.fncNumber(mdr.GetValue(intIndex))
             End Get
         End Property
 
         Default Public ReadOnly Property Item(ByVal strName As String) As Object
             Get
-                Return mdr.GetValue(mdr.GetOrdinal(strName))
+                Return OracleSql.fncNumber(mdr.GetValue(mdr.GetOrdinal(strName)))
             End Get
         End Property
 
@@ -254,7 +254,13 @@ Namespace Oracle.DataAccess.Client
                     ' Oracle は列名を大文字で返す
                     For Each col As DataColumn In dtb.Columns
                         col.ColumnName = col.ColumnName.ToUpperInvariant()
+                        If col.DataType Is GetType(Decimal) Then
+                            For Each dr As DataRow In dtb.Rows
+                                dr(col) = OracleSql.fncNumber(dr(col))
+                            Next
+                        End If
                     Next
+                    dtb.AcceptChanges()
                     Return intCount
                 End Using
             End Using
@@ -272,6 +278,12 @@ Namespace Oracle.DataAccess.Client
 
         Private Sub New()
         End Sub
+
+        ''' <summary>A NUMBER comes back from Oracle without trailing zeros (10, not 10.00).</summary>
+        Public Shared Function fncNumber(ByVal objValue As Object) As Object
+            If TypeOf objValue Is Decimal Then Return CDec(objValue) / 1.0000000000000000000000000000D
+            Return objValue
+        End Function
 
         Public Shared Function Translate(ByVal strSQL As String) As String
             Dim strOut As String = Regex.Replace(strSQL, "\bNVL\s*\(", "COALESCE(", RegexOptions.IgnoreCase)
