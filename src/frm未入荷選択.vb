@@ -198,7 +198,7 @@ Public Class frm未入荷選択
     Private Sub subAddMeisai(ByVal dr As DataRow)
         Dim intX As Integer = mMrs.RowCount + 1
         Dim udtKey As New clsHACY.ClsHACY.Data_Key
-        Dim udtM As New clsHACY.ClsHACY.Data_M
+        Dim udtM As clsHACY.ClsHACY.Data_M = clsHACY.ClsHACY.fncData_M(Function(strCol) dr(strCol))
 
         With udtKey
             .intKAISYA = gintIni会社
@@ -207,28 +207,6 @@ Public Class frm未入荷選択
             .intKUBN = 1
             .intSIIRE = dr("SIIRE")
             .intDENP = dr("DENP")
-        End With
-        With udtM
-            .intGYO = dr("GYO")
-            .lngTANTO = dr("TANTO")
-            .intMAKER = dr("MAKER")
-            .intBUMON = dr("BUMON")
-            .lngJAN = dr("JAN")
-            .intHAHOU = dr("HAHOU")
-            .intITAK = dr("ITAK")
-            .intTAXKUBN = dr("TAXKUBN")
-            .decDKIN = dr("DKIN")
-            .decDKINS = dr("DKINS")
-            .decUKIN = dr("UKIN")
-            .decUKINS = dr("UKINS")
-            .decKOSU = dr("KOSU")
-            .decSIKOSU = dr("SIKOSU")
-            .intNDATE = dr("NDATE")
-            .intSIDATE = dr("SIDATE")
-            .intSIDENP = dr("SIDENP")
-            .intSIENDDATE = dr("SIENDDATE")
-            .intchkDelete = 0
-            .strMEMO1 = dr("MEMO1").ToString.TrimEnd
         End With
         gudtHACY_Key(intX) = udtKey
         gudtHACY_M(intX) = udtM

@@ -34,8 +34,8 @@ Namespace frmDENP_GET
         Public gintOut仕入先 As Integer
         Public gintOut連番 As Integer
 
-        Private WithEvents grdList As DataGridView
-        Private WithEvents btnOK As Button
+        Private grdList As DataGridView
+        Private btnOK As Button
         Private btnCancel As Button
 
         Public Sub New()
@@ -45,6 +45,7 @@ Namespace frmDENP_GET
 
             grdList = fncNewGrid(Me)
             btnOK = fncNewButton("ＯＫ")
+            Call subWirePick(grdList, btnOK, AddressOf subPick)
             btnCancel = fncNewButton("キャンセル", DialogResult.Cancel)
             fncNewButtons(Me, btnCancel, btnOK)
             Me.CancelButton = btnCancel
@@ -112,21 +113,6 @@ Namespace frmDENP_GET
             gintOut連番 = CInt(drv("SEQ"))
             gblnOutFlag = True
             Me.DialogResult = DialogResult.OK
-        End Sub
-
-        Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
-            Call subPick()
-        End Sub
-
-        Private Sub grdList_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdList.CellDoubleClick
-            If e.RowIndex >= 0 Then Call subPick()
-        End Sub
-
-        Private Sub grdList_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles grdList.KeyDown
-            If e.KeyCode = Keys.Enter Then
-                e.Handled = True
-                Call subPick()
-            End If
         End Sub
 
     End Class

@@ -45,13 +45,13 @@ Namespace frmMASTER_GET
         Public mlngOutCD As Long
         Public mstrOutNM As String = ""
 
-        Private WithEvents grdList As DataGridView
+        Private grdList As DataGridView
         Private pnlCond As Panel
         Private lblCond1 As Label
         Private txtFrom1 As TextBox
         Private txtTo1 As TextBox
         Private WithEvents btnSearch As Button
-        Private WithEvents btnOK As Button
+        Private btnOK As Button
         Private btnCancel As Button
 
         '--- 呼び出し側は版数 2.0.0.0 以上で intDispSort_* を渡す
@@ -87,6 +87,7 @@ Namespace frmMASTER_GET
             Me.Controls.Add(pnlCond)
 
             btnOK = fncNewButton("ＯＫ")
+            Call subWirePick(grdList, btnOK, AddressOf subPick)
             btnCancel = fncNewButton("キャンセル", DialogResult.Cancel)
             fncNewButtons(Me, btnCancel, btnOK)
             Me.CancelButton = btnCancel
@@ -168,21 +169,6 @@ Namespace frmMASTER_GET
             mstrOutNM = drv("NM").ToString
             mblnOutFlag = True
             Me.DialogResult = DialogResult.OK
-        End Sub
-
-        Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
-            Call subPick()
-        End Sub
-
-        Private Sub grdList_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdList.CellDoubleClick
-            If e.RowIndex >= 0 Then Call subPick()
-        End Sub
-
-        Private Sub grdList_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles grdList.KeyDown
-            If e.KeyCode = Keys.Enter Then
-                e.Handled = True
-                Call subPick()
-            End If
         End Sub
 
     End Class

@@ -31,11 +31,11 @@ Namespace frmSYOHN_SELECT
         Public mblnOutFlag As Boolean
         Public mudtOutSYOHN() As OutSYOHN = New OutSYOHN() {}
 
-        Private WithEvents grdList As DataGridView
+        Private grdList As DataGridView
         Private txtNM As TextBox
         Private lblSiire As Label
         Private WithEvents btnSearch As Button
-        Private WithEvents btnOK As Button
+        Private btnOK As Button
         Private btnCancel As Button
 
         Public Sub New()
@@ -58,6 +58,7 @@ Namespace frmSYOHN_SELECT
             Me.AcceptButton = btnSearch
 
             btnOK = fncNewButton("ＯＫ")
+            Call subWirePick(grdList, btnOK, AddressOf subPick)
             btnCancel = fncNewButton("キャンセル", DialogResult.Cancel)
             fncNewButtons(Me, btnCancel, btnOK)
             Me.CancelButton = btnCancel
@@ -123,21 +124,6 @@ Namespace frmSYOHN_SELECT
             mudtOutSYOHN = lst.ToArray
             mblnOutFlag = True
             Me.DialogResult = DialogResult.OK
-        End Sub
-
-        Private Sub btnOK_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnOK.Click
-            Call subPick()
-        End Sub
-
-        Private Sub grdList_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles grdList.CellDoubleClick
-            If e.RowIndex >= 0 Then Call subPick()
-        End Sub
-
-        Private Sub grdList_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles grdList.KeyDown
-            If e.KeyCode = Keys.Enter Then
-                e.Handled = True
-                Call subPick()
-            End If
         End Sub
 
     End Class

@@ -74,6 +74,20 @@ Friend Module modDialog
         Return grd
     End Function
 
+    '--- 一覧から選ぶ: ＯＫ、ダブルクリック、Enter で subPick
+    Friend Sub subWirePick(ByVal grd As DataGridView, ByVal btnOK As Button, ByVal subPick As Action)
+        AddHandler btnOK.Click, Sub(sender As Object, e As EventArgs) subPick()
+        AddHandler grd.CellDoubleClick, Sub(sender As Object, e As DataGridViewCellEventArgs)
+                                            If e.RowIndex >= 0 Then subPick()
+                                        End Sub
+        AddHandler grd.KeyDown, Sub(sender As Object, e As KeyEventArgs)
+                                    If e.KeyCode = Keys.Enter Then
+                                        e.Handled = True
+                                        subPick()
+                                    End If
+                                End Sub
+    End Sub
+
     '--- 下のボタン欄
     Friend Function fncNewButtons(ByVal frm As Form, ByVal ParamArray btn() As Button) As FlowLayoutPanel
         Dim pnl As New FlowLayoutPanel

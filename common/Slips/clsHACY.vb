@@ -80,6 +80,36 @@ Namespace clsHACY
         End Sub
 
         '*****************************************************************************************************
+        'NAME           : fncData_M
+        'FUNCTION       : 発注明細 (HACYM) 1 行の列 (fncCol(列名)) から Data_M を作る
+        '*****************************************************************************************************
+        Public Shared Function fncData_M(ByVal fncCol As Func(Of String, Object)) As Data_M
+            Dim udtM As New Data_M
+            With udtM
+                .intGYO = fncCol("GYO")
+                .lngTANTO = fncCol("TANTO")
+                .intMAKER = fncCol("MAKER")
+                .intBUMON = fncCol("BUMON")
+                .lngJAN = fncCol("JAN")
+                .intHAHOU = fncCol("HAHOU")
+                .intITAK = fncCol("ITAK")
+                .intTAXKUBN = fncCol("TAXKUBN")
+                .decDKIN = fncCol("DKIN")
+                .decDKINS = fncCol("DKINS")
+                .decUKIN = fncCol("UKIN")
+                .decUKINS = fncCol("UKINS")
+                .decKOSU = fncCol("KOSU")
+                .decSIKOSU = fncCol("SIKOSU")
+                .intNDATE = fncCol("NDATE")
+                .intSIDATE = fncCol("SIDATE")
+                .intSIDENP = fncCol("SIDENP")
+                .intSIENDDATE = fncCol("SIENDDATE")
+                .strMEMO1 = fncCol("MEMO1")
+            End With
+            Return udtM
+        End Function
+
+        '*****************************************************************************************************
         'NAME           : FncHACYU_DATA_Get
         'FUNCTION       : mudtKey の発注明細 (intGYO = 0 なら全行) を mudtM(1..mintM_Raed_Max) へ。
         '                 最初の行のキーを mudtKey へ返す。0 件でも True (False はエラー)
@@ -102,29 +132,7 @@ Namespace clsHACY
                                 udtKey.intSIIRE = dr("SIIRE")
                                 udtKey.intDENP = dr("DENP")
                             End If
-                            Dim udtM As New Data_M
-                            With udtM
-                                .intGYO = dr("GYO")
-                                .lngTANTO = dr("TANTO")
-                                .intMAKER = dr("MAKER")
-                                .intBUMON = dr("BUMON")
-                                .lngJAN = dr("JAN")
-                                .intHAHOU = dr("HAHOU")
-                                .intITAK = dr("ITAK")
-                                .intTAXKUBN = dr("TAXKUBN")
-                                .decDKIN = dr("DKIN")
-                                .decDKINS = dr("DKINS")
-                                .decUKIN = dr("UKIN")
-                                .decUKINS = dr("UKINS")
-                                .decKOSU = dr("KOSU")
-                                .decSIKOSU = dr("SIKOSU")
-                                .intNDATE = dr("NDATE")
-                                .intSIDATE = dr("SIDATE")
-                                .intSIDENP = dr("SIDENP")
-                                .intSIENDDATE = dr("SIENDDATE")
-                                .strMEMO1 = dr("MEMO1")
-                            End With
-                            lstM.Add(udtM)
+                            lstM.Add(fncData_M(Function(strCol) dr(strCol)))
                         Loop
                     End Using
                 End Using
