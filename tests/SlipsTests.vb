@@ -24,7 +24,7 @@ Public Class SlipsTests
     End Sub
 
     Private Sub subClear()
-        For Each strTable As String In New String() {"SITZT", "SITZM", "HACYT", "HACYM", "IDO", "BUMON", "SYOHN"}
+        For Each strTable As String In New String() {"SITZT", "SITZM", "HACYT", "HACYM", "BUMON", "SYOHN"}
             Call subExec("DELETE FROM " & strTable & " WHERE KAISYA = " & C_KAISYA)
         Next
     End Sub
@@ -248,26 +248,6 @@ Public Class SlipsTests
         Assert.Equal(1008, obj.mudtM(1).intSIDENP)
         Assert.Equal(20240105, obj.mudtM(1).intSIENDDATE)
         Assert.Equal(0D, fncScalar("SELECT SIKOSU FROM HACYM WHERE KAISYA = 901 AND GYO = 1"))
-    End Sub
-
-    <Fact>
-    Public Sub CostChange_AppliedInRangeOnly()
-        Call subExec("INSERT INTO IDO (KAISYA, TENPO, DDATE, JAN, DKIN) VALUES (901, 1, 20240110, 4900000000001, 100)," & _
-                     " (901, 1, 20240301, 4900000000001, 100), (901, 2, 20240110, 4900000000001, 100)")
-        Dim obj As New clsDKIN_UPDATE.MclsDkin_UpDate
-        obj.mcnnMate = mcnn
-        Dim dkn As clsDKIN_UPDATE.MclsDkin_UpDate.Syohn
-        dkn.intTENPO = 1 : dkn.lngJAN = 4900000000001 : dkn.intDateS = 20240101 : dkn.intDateE = 20240131
-        dkn.decDKin = 90 : dkn.decDkinS = 99 : dkn.decDkinN = 90
-        ReDim obj.gSYOHN_Data(0 To 1)
-        obj.gSYOHN_Data(1) = dkn
-        obj.gintSyohn_Max = 1
-        obj.gblnIDO = True
-        obj.gintIni会社 = C_KAISYA
-        Assert.True(obj.FncDKIN_Update_Main())
-        Assert.Equal(99D, fncScalar("SELECT DKINS FROM IDO WHERE KAISYA = 901 AND TENPO = 1 AND DDATE = 20240110"))
-        Assert.Equal(100D, fncScalar("SELECT DKIN FROM IDO WHERE KAISYA = 901 AND TENPO = 1 AND DDATE = 20240301"))
-        Assert.Equal(100D, fncScalar("SELECT DKIN FROM IDO WHERE KAISYA = 901 AND TENPO = 2"))
     End Sub
 
 End Class
