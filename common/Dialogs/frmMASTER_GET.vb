@@ -54,13 +54,6 @@ Namespace frmMASTER_GET
         Private btnOK As Button
         Private btnCancel As Button
 
-        '--- 呼び出し側は版数 2.0.0.0 以上で intDispSort_* を渡す
-        Public Shadows ReadOnly Property ProductVersion As String
-            Get
-                Return "2.0.0.0"
-            End Get
-        End Property
-
         Public Sub New()
             Me.Text = "マスター参照"
             Me.StartPosition = FormStartPosition.CenterParent
