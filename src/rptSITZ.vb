@@ -12,14 +12,7 @@ Public Class rptSITZ
         mblnNewPagePerGroup = True
         mintLinesPerPage = 36
 
-        '--- ヘッダ
-        Call subAddHeader("KUBN_NM", "区分")
-        Call subAddHeader("TENPO_NM", "店舗")
-        Call subAddHeader("SIIRE_NM", "仕入先")
-        Call subAddHeader("DDATE", "伝票日付", "0000/00/00", True)
-        Call subAddHeader("DENP", "伝票番号", "0")
-        Call subAddHeader("TANTO_NM", "担当")
-        Call subAddHeader("MEMO", "メモ", "", True)
+        Call subAddヘッダ()
 
         '--- 明細
         Call subAddDetail("GYO", "行", 3, "0")
@@ -30,6 +23,17 @@ Public Class rptSITZ
         Call subAddDetail("DKEIN", "原価金額", 12, "#,##0")
         Call subAddDetail("UKINN", "売単価", 11, "#,##0.00")
         Call subAddDetail("UKEIN", "売価金額", 12, "#,##0")
+    End Sub
+
+    '--- ヘッダ (rptMonitor は自分のヘッダに替える)
+    Protected Overridable Sub subAddヘッダ()
+        Call subAddHeader("KUBN_NM", "区分")
+        Call subAddHeader("TENPO_NM", "店舗")
+        Call subAddHeader("SIIRE_NM", "仕入先")
+        Call subAddHeader("DDATE", "伝票日付", "0000/00/00", True)
+        Call subAddHeader("DENP", "伝票番号", "0")
+        Call subAddHeader("TANTO_NM", "担当")
+        Call subAddHeader("MEMO", "メモ", "", True)
     End Sub
 
     '--- FLG_NM 0 は部門行(JAN=0) : 部門コード・部門名、1 は商品行 : JAN・商品名

@@ -16,20 +16,9 @@ Namespace FrmPassWard
         Private btnCancel As Button
 
         Public Sub New()
-            Me.Text = "パスワード入力"
-            Me.StartPosition = FormStartPosition.CenterParent
-            Me.FormBorderStyle = FormBorderStyle.FixedDialog
-            Me.Size = New Size(300, 130)
-            Dim pnl As New Panel
-            pnl.Dock = DockStyle.Fill
-            txtPass = fncNewField(pnl, "パスワード", 12)
-            txtPass.PasswordChar = "*"c
-            Me.Controls.Add(pnl)
             btnOK = fncNewButton("ＯＫ")
             btnCancel = fncNewButton("キャンセル", DialogResult.Cancel)
-            fncNewButtons(Me, btnCancel, btnOK)
-            Me.AcceptButton = btnOK
-            Me.CancelButton = btnCancel
+            txtPass = fncNewPassWord(Me, btnOK, btnCancel)
         End Sub
 
         '*****************************************************************************************************

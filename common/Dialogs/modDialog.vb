@@ -88,6 +88,23 @@ Friend Module modDialog
                                 End Sub
     End Sub
 
+    '--- パスワード入力の画面 (伏字の入力欄、ＯＫ・キャンセル) を frm に作り、入力欄を返す
+    Friend Function fncNewPassWord(ByVal frm As Form, ByVal btnOK As Button, ByVal btnCancel As Button) As TextBox
+        frm.Text = "パスワード入力"
+        frm.StartPosition = FormStartPosition.CenterParent
+        frm.FormBorderStyle = FormBorderStyle.FixedDialog
+        frm.Size = New Size(300, 130)
+        Dim pnl As New Panel
+        pnl.Dock = DockStyle.Fill
+        Dim txtPass As TextBox = fncNewField(pnl, "パスワード", 12)
+        txtPass.PasswordChar = "*"c
+        frm.Controls.Add(pnl)
+        fncNewButtons(frm, btnCancel, btnOK)
+        frm.AcceptButton = btnOK
+        frm.CancelButton = btnCancel
+        Return txtPass
+    End Function
+
     '--- 下のボタン欄
     Friend Function fncNewButtons(ByVal frm As Form, ByVal ParamArray btn() As Button) As FlowLayoutPanel
         Dim pnl As New FlowLayoutPanel
