@@ -550,6 +550,7 @@ Partial Public Class frmH0301NS
 
     End Sub
     Private Sub mrsSITZM_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mrsMeisai.KeyDown
+        If mrsMeisai.CurrentRow Is Nothing Then Exit Sub
         Dim intRow As Integer = CType(mrsMeisai.CurrentRow, Section).Index
         If intRow < 0 Then
             Exit Sub

@@ -295,6 +295,44 @@ Public Class EosFormTests
         End Try
     End Sub
 
+    '--- 明細にフォーカスがある時の F12 / F3 / F1 (KeyPreview のフォームが先に受け、同じキーが明細にも届く)
+    <Fact>
+    Public Sub FKeys_FromGrid_SaveClearAndReturn()
+        Call subSeed()
+        Call subSeedOrder(7009)
+        Call subSeedOrder(7010)
+        Dim exKey As Exception = Nothing
+        Dim hdlKey As New Threading.ThreadExceptionEventHandler(Sub(o, ev) exKey = ev.Exception)
+        AddHandler Application.ThreadException, hdlKey
+        Dim frm As frmH0302NS = fncOpenMain()
+        Try
+            Call subOn0301(Sub(f)
+                               For Each enmKey As Keys In {Keys.F12, Keys.F3}
+                                   f.txtH_Denp.Text = If(enmKey = Keys.F12, "7009", "7010")
+                                   Call subPress(f.txtH_Denp, Keys.Enter)
+                                   Call subType(f.txtDenp, "8009")
+                                   f.mrsMeisai.Focus()
+                                   f.mrsMeisai.CurrentCellPosition = New CellPosition(1, "chkDelete")
+                                   Call subSendKey(f.mrsMeisai, enmKey)
+                                   Assert.True(f.Visible)
+                                   Assert.Equal(0, f.mrsMeisai.RowCount)
+                               Next
+                               Call subSendKey(f.mrsMeisai, Keys.F1)
+                           End Sub)
+            Call subOpen0301(frm)
+            Assert.Null(exKey)
+            Assert.Empty(glstMsg)
+            Assert.False(Application.OpenForms.OfType(Of frmH0301NS).Any(Function(f) f.Visible))
+            Assert.Equal(15D, fncDec("SELECT SUM(KOSU) FROM SITZM WHERE KAISYA = 1 AND DENP = 8009 AND DELDATE = 0"))
+            Assert.Equal(0D, fncDec("SELECT SUM(SIKOSU) FROM HACYM WHERE KAISYA = 1 AND DENP = 7010"))
+            Call subKey(frm, 3)
+            Assert.True(frm.Visible)
+        Finally
+            RemoveHandler Application.ThreadException, hdlKey
+            frm.Close()
+        End Try
+    End Sub
+
     '--- F1 で戻った主画面はそのまま使え、もう一度 F5 で開いた画面でも受け入れられる
     <Fact>
     Public Sub F1_BackToMain_MainSavesAndReentryWorks()

@@ -132,6 +132,15 @@ Public Module FormHarness
         Call subPump(50)
     End Sub
 
+    '--- フォーカスのあるコントロールにキーを送る (WM_KEYDOWN / WM_KEYUP をメッセージの列に置き、打鍵と同じ道を通す)
+    Public Sub subSendKey(ByVal ctl As Control, ByVal enmKey As Keys)
+        Dim mtd As MethodInfo = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethods(BindingFlags.NonPublic Or BindingFlags.Static).First(Function(m) m.Name = "PostMessage" AndAlso m.GetParameters.Length = 4)
+        For Each intMsg As Integer In {&H100, &H101}
+            mtd.Invoke(Nothing, New Object() {ctl.Handle, [Enum].ToObject(mtd.GetParameters(1).ParameterType, intMsg), New IntPtr(enmKey), IntPtr.Zero})
+        Next
+        Call subPump(100)
+    End Sub
+
     '--- 明細のセルに入力して Enter (CellValidating が走る)
     Public Sub subTypeCell(ByVal mrs As GcMultiRow, ByVal intRow As Integer, ByVal strCell As String, ByVal strText As String)
         mrs.Focus()
