@@ -28,7 +28,7 @@ Public Class rptMonitor
         Call subAddHeader("MAKER", "メーカー", "0")
         Call subAddHeader("ITAK", "委託", "0")
         Call subAddHeader("TAXKUBN", "税区分", "0")
-        Call subAddHeader("CYOUAI", "調整", "0")
+        Call subAddHeader("CYOUAI", "帳合", "0")
         Call subAddHeader("DELDATE", "削除日", "0")
         Call subAddHeader("SORYO", "送料", "#,##0", True)
         Call subAddHeader("TDKEIN", "原価合計", "#,##0")

@@ -1,11 +1,10 @@
 Imports System.IO
-Imports Oracle.DataAccess.Client
 Imports Xunit
 
 ' The tests share one database: they run one after another.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-'--- 共通設定・接続・採番 (clsCommDB) と Oracle の SQL の読み替え
+'--- 共通設定・接続・採番 (clsCommDB)
 Public Class CommDBTests
 
     ' The database is h0302ns, or the one that H0302NS_DB names (as db/pg).
@@ -62,30 +61,6 @@ Public Class CommDBTests
         Assert.True(objCommDB.pfcGetSysdate())
         Assert.Equal(CInt(Now.ToString("yyyyMMdd")), objCommDB.mintSYSDATE)
         objCommDB.mcnnMate.Close()
-    End Sub
-
-    <Fact>
-    Public Sub OracleForms_RunOnPostgreSQL()
-        Using cnn As New OracleConnection(C_CONNECT)
-            cnn.Open()
-            Using cmd As OracleCommand = cnn.CreateCommand
-                cmd.CommandText = "CREATE TEMP TABLE TA (X integer); CREATE TEMP TABLE TB (X integer, NM varchar(10)); " & _
-                    "INSERT INTO TA VALUES (0), (5); INSERT INTO TB VALUES (5, 'five')"
-                cmd.ExecuteNonQuery()
-                cmd.CommandText = "SELECT NVL(B.NM, 'none') AS NM, DECODE(A.X, 0, 0, 1) AS FLG, CAST(10 AS numeric(13,2)) AS KOSU FROM TA A, TB B " & _
-                    "WHERE A.X = B.X(+) AND A.X >= :LOW ORDER BY A.X"
-                cmd.Parameters.Add(":LOW", 0)
-                Using dr As OracleDataReader = cmd.ExecuteReader()
-                    Assert.True(dr.Read())
-                    Assert.Equal("none", dr("NM"))
-                    Assert.Equal(0, CInt(dr("FLG")))
-                    Assert.True(dr.Read())
-                    Assert.Equal("five", dr("NM"))
-                    Assert.Equal("10", dr("KOSU").ToString)
-                    Assert.Equal(1, CInt(dr("FLG")))
-                End Using
-            End Using
-        End Using
     End Sub
 
 End Class

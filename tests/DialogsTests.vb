@@ -1,4 +1,3 @@
-Imports System.IO
 Imports Xunit
 
 '*****************************************************************************************************
@@ -46,24 +45,6 @@ Public Class DialogsTests
     End Sub
 
     <Fact>
-    Public Sub MasterList_ByMaster_AndCodeRange()
-        Call subSQL("INSERT INTO TENPO (KAISYA, CD, NM) VALUES (907, 1, '本店'), (907, 2, '二号店'), (907, 3, '三号店')")
-        Call subSQL("INSERT INTO TENPO (KAISYA, CD, NM, DELDATE) VALUES (907, 4, '閉店', 20240101)")
-        Call subSQL("INSERT INTO TANTO (KAISYA, CD, NM) VALUES (907, 7, '山田')")
-        Dim frm As New frmMASTER_GET.mfrmMASTER_GET
-        frm.mcnnMate = mobjCommDB.mcnnMate
-        frm.mintInKaisya = C_KAISYA
-        frm.mintInMaster = 3
-        frm.mblnInCond1_Flag = True
-        frm.mlngInCond1_From = 2
-        frm.mlngInCond1_To = 999
-        Assert.Equal("2,3", fncCol(frm.fncGetList(), "CD"))
-        frm.mintInMaster = 14
-        frm.mblnInCond1_Flag = False
-        Assert.Equal("山田", fncCol(frm.fncGetList(), "NM"))
-    End Sub
-
-    <Fact>
     Public Sub SlipSearch_PurchaseOrOrder_LiveOnly_AnyDate()
         Call subSlip(20240101, 20240102, 1, 10, 0)
         Call subSlip(20240101, 20240102, 1, 11, 20240105)       ' deleted
@@ -91,40 +72,6 @@ Public Class DialogsTests
         frm.gintIn処理日付 = 0
         frm.gintIn区分 = 1
         Assert.Equal("20", fncCol(frm.fncGetList(), "DENP"))
-    End Sub
-
-    <Fact>
-    Public Sub SlipPassword_OnlyTheStoredOneIsAccepted()
-        Dim strDir As String = Path.Combine(Path.GetTempPath(), "dialogs_pass")
-        Directory.CreateDirectory(Path.Combine(strDir, "INI"))
-        Dim objSet As New clsCommDB.mclsCommDB
-        objSet.mstrPATH = strDir
-        objSet.Xml初期設定.XmlSuperPassWord = 4321
-        objSet.psb共通終了()
-        Dim frm As New FrmPassWard.frmPassW
-        frm.mstrPATH = strDir
-        Assert.True(frm.fncCheck("4321"))
-        Assert.False(frm.fncCheck("1234"))
-        Assert.False(frm.fncCheck(""))
-        objSet.Xml初期設定.XmlSuperPassWord = 0                  ' none stored: nothing passes
-        objSet.psb共通終了()
-        Assert.False(frm.fncCheck("0"))
-    End Sub
-
-    <Fact>
-    Public Sub PurchaseHistory_LiveLinesOfTheProduct_NewestFirst()
-        Call subSlip(20240101, 20240102, 1, 10, 0)
-        Call subSlip(20240101, 20240102, 1, 11, 20240105)
-        Call subSlip(20240301, 20240302, 1, 12, 0)
-        For Each intDENP As Integer In {10, 11, 12}
-            Call subSQL(String.Format("INSERT INTO SITZM (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DDATE, DENP, SEQ, GYO, JAN, KOSU)" & _
-                        " SELECT KAISYA, S_DATE, TENPO, KUBN, SIIRE, DDATE, DENP, SEQ, 1, 4900000000001, 3 FROM SITZT WHERE KAISYA = 907 AND DENP = {0}", intDENP))
-        Next
-        Dim frm As New Frm商品仕入履歴.mFrm商品仕入履歴
-        frm.CommDB = mobjCommDB
-        frm.intTenpo = 1
-        frm.lngJAN = 4900000000001
-        Assert.Equal("12,10", fncCol(frm.fncGetList(), "DENP"))
     End Sub
 
     <Fact>

@@ -109,6 +109,33 @@ Public Class MainPrintLookupTests
         End Try
     End Sub
 
+    '*** F4: 画面から入れた新規伝票は入力順の SEQ を取り、モニターでは伝票ごとに明細がまとまる
+    <Fact>
+    Public Sub F4_MonitorKeepsEachNewSlipsLinesTogetherInInputOrder()
+        Call subSeed()
+        Dim frm As frmH0302NS = fncOpenMain()
+        Try
+            For Each strDenp As String In {"6012", "6011"}
+                Call subType(frm.txtSiire, "10")
+                frm.chkPrint.Checked = True
+                frm.txtDenp.Text = strDenp
+                Call subPress(frm.txtDenp, Keys.Enter)
+                For intRow As Integer = 0 To 1
+                    Call subTypeCell(frm.mrsMeisai, intRow, "JAN", "4901234567894")
+                    Call subTypeCell(frm.mrsMeisai, intRow, "KOSU", "1")
+                Next
+                Call subKey(frm, 12)
+            Next
+            Dim lstMonitor As New List(Of String)
+            gqueForm.Enqueue(fncView(lstMonitor, DialogResult.Cancel))
+            Call subKey(frm, 4)
+            Assert.Equal({"6012", "6011"}, Text.RegularExpressions.Regex.Matches(String.Join(vbLf, lstMonitor), "伝票番号:(\d+)") _
+                .Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Groups(1).Value))
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
     '*** Shift+F3: 問い合わせて (No は何もしない) この端末の印刷フラグを消す。F9 で対象がなければその旨
     <Fact>
     Public Sub PrintFlags_ShiftF3AsksThenResets_F9WithNoneSaysSo()

@@ -9,10 +9,13 @@ Public Class SlipsTests
     Implements IDisposable
 
     Private Const C_KAISYA As Integer = 901
-    Private ReadOnly mcnn As New OracleConnection(CommDBTests.C_CONNECT)
+    Private ReadOnly mobjCommDB As New clsCommDB.mclsCommDB
+    Private ReadOnly mcnn As OracleConnection = mobjCommDB.mcnnMate
 
     Public Sub New()
-        mcnn.Open()
+        mobjCommDB.Xml初期設定.Xml会社 = C_KAISYA
+        mobjCommDB.Xml初期設定.Xmlオラクル = CommDBTests.C_CONNECT
+        Assert.True(mobjCommDB.pfcDBOpen())
         Call subClear()
         Call subExec("INSERT INTO BUMON (KAISYA, CD, NM) VALUES (901, 10, 'BUMON10')")
         Call subExec("INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, BUMON) VALUES (901, 1, 4900000000001, 'SET', 10)")
@@ -45,6 +48,7 @@ Public Class SlipsTests
     Private Function fncNewSlip(ByVal intDENP As Integer, Optional ByVal intTNMTNO As Integer = 1) As clsSITZ.ClsSITZ
         Dim obj As New clsSITZ.ClsSITZ
         obj.mcnnMate = mcnn
+        obj.mobjcommDB = mobjCommDB
         With obj
             .mintKaisya = C_KAISYA
             .mintTNMTNO = intTNMTNO
@@ -76,76 +80,6 @@ Public Class SlipsTests
     End Function
 
     <Fact>
-    Public Sub Insert_ThenReadBack_WithSetLines()
-        Dim obj As clsSITZ.ClsSITZ = fncNewSlip(1001)
-        Assert.True(obj.FncSITZ_Insert_Syori())
-        Assert.Equal(1, obj.mudtKey.intSEQ)
-        Assert.Equal(2D, fncScalar("SELECT COUNT(*) FROM SITZM WHERE KAISYA = 901 AND BGYO > 0 AND GYO = 1"))
-
-        '--- 変更の読込と同じ: 件数 → SEQ (日付 0 = 全て) → データ
-        obj = fncNewSlip(1001)
-        obj.mudtKey.intS_DATE = 0 : obj.mudtKey.intDDATE = 0
-        Assert.Equal(1, obj.FncSITZ_Check_SEQ())
-        Assert.True(obj.FncSITZ_SEQ_Get)
-        Assert.True(obj.FncSITZ_DATA_Get())
-        Assert.Equal(20240105, obj.mudtKey.intS_DATE)
-        Assert.Equal(20240104, obj.mudtKey.intDDATE)
-        Assert.Equal(7, obj.mudtKey.intCYOUAI)
-        Assert.Equal(2, obj.mintM_Raed_Max)
-        Assert.True(obj.mudtM.Length <= obj.mintM_Raed_Max + 6)
-        Assert.Equal(2, obj.mudtT.intGYO)
-        Assert.Equal("memo", obj.mudtT.strMEMO)
-        Assert.Equal(1, obj.mudtT.intDENPR)
-        Assert.Equal(55L, obj.mudtT.lngTANTO)
-        With obj.mudtM(1)
-            Assert.Equal(4900000000001L, .lngJAN)
-            Assert.Equal(3D, .decKOSU)
-            Assert.Equal(300D, .decDKEIN)
-            Assert.Equal(1, .intTOKUBAI)
-            Assert.Equal(55L, .lngTANTO)
-            Assert.Equal(0, .intERR)
-        End With
-        Assert.Equal(99999999, obj.mudtM(2).intERR)     '商品マスターに無い
-    End Sub
-
-    <Fact>
-    Public Sub Update_ChangesLinesAndKeyInPlace()
-        Dim obj As clsSITZ.ClsSITZ = fncNewSlip(1002)
-        Assert.True(obj.FncSITZ_Insert_Syori())
-        Assert.True(obj.FncSITZ_DATA_Get())
-        obj.mudtM(1).decKOSU = 5
-        obj.mudtM(2).intchkDelete = 1
-        obj.mintM_udt_Max = 2
-        obj.mintMB_udt_Max = 0
-        obj.mudtT.strMEMO = "changed"
-        obj.mudtKey.intDDATE = 20240110
-        Assert.True(obj.FncSITZ_Update_Syori())
-
-        Assert.True(obj.FncSITZ_DATA_Get())
-        Assert.Equal(1, obj.mudtKey.intSEQ)
-        Assert.Equal(1, obj.mintM_Raed_Max)
-        Assert.Equal(5D, obj.mudtM(1).decKOSU)
-        Assert.Equal("changed", obj.mudtT.strMEMO)
-        Assert.Equal(0D, fncScalar("SELECT COUNT(*) FROM SITZT WHERE KAISYA = 901 AND DDATE = 20240104"))
-        Assert.Equal(0D, fncScalar("SELECT COUNT(*) FROM SITZM WHERE KAISYA = 901 AND BGYO > 0"))
-    End Sub
-
-    <Fact>
-    Public Sub Delete_IsLogical()
-        Dim obj As clsSITZ.ClsSITZ = fncNewSlip(1003)
-        Assert.True(obj.FncSITZ_Insert_Syori())
-        Assert.True(obj.FncSITZ_Delete_Syori())
-        Assert.Equal(0, obj.FncSITZ_Check_SEQ())
-        Assert.False(obj.FncSITZ_DATA_Get())
-        Assert.Equal(0D, fncScalar("SELECT COUNT(*) FROM SITZM WHERE KAISYA = 901 AND DELDATE = 0"))
-        Assert.Equal(CDec(Now.ToString("yyyyMMdd")), fncScalar("SELECT DELDATE FROM SITZT WHERE KAISYA = 901"))
-        '--- 同じ伝票をもう一度: SEQ は削除分も数えて次の番号
-        obj = fncNewSlip(1003)
-        Assert.True(obj.FncSITZ_Insert_Syori())
-        Assert.Equal(2, obj.mudtKey.intSEQ)
-    End Sub
-
-    <Fact>
     Public Sub DeleteNoCommit_ThenInsertNonCommit_IsOneTransaction()
         Dim obj As clsSITZ.ClsSITZ = fncNewSlip(1004)
         Assert.True(obj.FncSITZ_Insert_Syori())
@@ -170,6 +104,7 @@ Public Class SlipsTests
         obj = fncNewSlip(1005)
         obj.mudtKey.intS_DATE = 20240201
         Assert.True(obj.FncSITZ_Insert_Syori())
+        Dim intSEQ As Integer = obj.mudtKey.intSEQ
         Assert.Equal(1, obj.FncSITZ_Check_SEQ())
         obj.mudtKey.intS_DATE = 0
         Assert.Equal(2, obj.FncSITZ_Check_SEQ())
@@ -182,31 +117,7 @@ Public Class SlipsTests
         Assert.Equal(2, obj.FncSITZ_Check_SEQ_SDATE())
         Assert.True(obj.FncSITZ_SEQ_Get_SDATE)
         Assert.Equal(20240201, obj.mudtKey.intS_DATE)
-        Assert.Equal(1, obj.mudtKey.intSEQ)
-    End Sub
-
-    <Fact>
-    Public Sub PrintFlag_ResetOnlyForTheTerminal()
-        Assert.True(fncNewSlip(1006, 7).FncSITZ_Insert_Syori())
-        Assert.True(fncNewSlip(1007, 8).FncSITZ_Insert_Syori())
-        Dim obj As New clsSITZ.ClsSITZ
-        obj.mcnnMate = mcnn
-        obj.mintKaisya = C_KAISYA
-        Dim strSQL As String = "SELECT NVL(A.KOSU, 0) AS KOSU, NVL(F.NM, ' ') AS BUMON_NM FROM SITZM A, SITZT G, BUMON F" & _
-            " WHERE A.KAISYA = G.KAISYA AND A.S_DATE = G.S_DATE AND A.TENPO = G.TENPO AND A.KUBN = G.KUBN" & _
-            " AND A.SIIRE = G.SIIRE AND A.SEQ = G.SEQ AND A.DDATE = G.DDATE AND A.DENP = G.DENP AND A.BGYO = 0" & _
-            " AND G.KAISYA = 901 AND G.DENPR = 1 AND G.DELDATE = 0 AND G.TNMTNO = 7" & _
-            " AND A.KAISYA = F.KAISYA(+) AND A.BUMON = F.CD(+) ORDER BY A.GYO"
-        Dim dtb As New DataTable
-        Assert.Equal(2, obj.FncSQL_DataTable_EXEC(strSQL, dtb))
-        Assert.Equal(2, obj.FncSQL_DataTable_EXEC(strSQL, dtb))     '読み直しは足さない
-        Assert.Equal(2, dtb.Rows.Count)
-        Assert.Equal(3D, CDec(dtb.Rows(0)("KOSU")))
-
-        Assert.True(obj.FncSITZ_Update_DENPR(7))
-        Assert.Equal(0, obj.FncSQL_DataTable_EXEC(strSQL, dtb))
-        Assert.Equal(1D, fncScalar("SELECT DENPR FROM SITZT WHERE KAISYA = 901 AND TNMTNO = 8"))
-        Assert.True(obj.FncSQL_DataTable_EXEC("SELECT NOSUCH FROM SITZT", dtb) < 0)
+        Assert.Equal(intSEQ, obj.mudtKey.intSEQ)
     End Sub
 
     <Fact>

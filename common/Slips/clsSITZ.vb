@@ -5,7 +5,7 @@ Namespace clsSITZ
     '*****************************************************************************************************
     'NAME           : ClsSITZ
     'FUNCTION       : 仕入伝票 (ヘッダ SITZT ＋ 明細 SITZM)
-    '                 SEQ     : 新規は伝票キー毎の MAX(SEQ)+1、FncSITZ_Insert_NonCmmit は渡された番号
+    '                 SEQ     : 新規は採番 (SEQMF 999) した番号、FncSITZ_Insert_NonCmmit は渡された番号
     '                 DELDATE : 削除は論理削除 (DELDATE = 削除日)。読込は DELDATE = 0 のみ
     '                 DENPR   : 1 = 未印刷 (印刷対象)。FncSITZ_Update_DENPR で 0 に戻す
     '                 明細    : mudtM(1..mintM_udt_Max) は BGYO = 0 / mudtMB(1..mintMB_udt_Max) はバラ行
@@ -304,18 +304,13 @@ Namespace clsSITZ
 
         '*****************************************************************************************************
         'NAME           : FncSITZ_Insert_Syori
-        'FUNCTION       : 新規登録 (SEQ = 伝票キー毎の MAX(SEQ)+1 を mudtKey.intSEQ に返す)
+        'FUNCTION       : 新規登録 (SEQ = mobjcommDB で採番した番号を mudtKey.intSEQ に返す)
         '*****************************************************************************************************
         Public Function FncSITZ_Insert_Syori() As Boolean
             Try
+                Call mobjcommDB.pfcGetSirtzSEQ_999()
                 mtrnOracle = mcnnMate.BeginTransaction()
-                Dim intSEQ As Integer
-                Using cmd As New OracleCommand("SELECT COALESCE(MAX(SEQ), 0) + 1 FROM SITZT WHERE" & _
-                                               C_WHERE_KEY.Replace("AND SEQ = :SEQ", ""), mcnnMate, mtrnOracle)
-                    Call subAddKey(cmd, mudtKey)
-                    intSEQ = CInt(cmd.ExecuteScalar())
-                End Using
-                Call subInsertSlip(intSEQ)
+                Call subInsertSlip(mobjcommDB.mintSirtzSEQ_999)
                 mtrnOracle.Commit()
                 Return True
             Catch ex As Exception
@@ -442,7 +437,7 @@ Namespace clsSITZ
         Private Function fncSeqGet(ByVal strWhere As String) As Boolean
             Try
                 Using cmd As New OracleCommand("SELECT SEQ, S_DATE, DDATE" & C_WHERE_DENP & strWhere & _
-                                               " ORDER BY S_DATE DESC, SEQ DESC LIMIT 1", mcnnMate)
+                                               " ORDER BY S_DATE DESC, SEQ DESC", mcnnMate)
                     Call subAddKey(cmd, mudtKey)
                     Using dr As OracleDataReader = cmd.ExecuteReader()
                         If Not dr.Read() Then Return False

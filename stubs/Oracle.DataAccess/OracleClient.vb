@@ -55,7 +55,7 @@ Namespace Oracle.DataAccess.Client
         End Function
 
         Public Function BeginTransaction() As OracleTransaction
-            Return New OracleTransaction(Me, mcnnPg.BeginTransaction())
+            Return New OracleTransaction(mcnnPg.BeginTransaction())
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -71,10 +71,8 @@ Namespace Oracle.DataAccess.Client
         Implements IDisposable
 
         Friend mtrnPg As NpgsqlTransaction
-        Public ReadOnly Property Connection As OracleConnection
 
-        Friend Sub New(ByVal cnn As OracleConnection, ByVal trn As NpgsqlTransaction)
-            Connection = cnn
+        Friend Sub New(ByVal trn As NpgsqlTransaction)
             mtrnPg = trn
         End Sub
 
@@ -125,9 +123,6 @@ Namespace Oracle.DataAccess.Client
         Public Property Connection As OracleConnection
         Public Property Transaction As OracleTransaction
         Public ReadOnly Property Parameters As New OracleParameterCollection
-
-        Public Sub New()
-        End Sub
 
         Public Sub New(ByVal strSQL As String, ByVal cnn As OracleConnection)
             CommandText = strSQL
@@ -188,18 +183,6 @@ Namespace Oracle.DataAccess.Client
             Return mdr.Read()
         End Function
 
-        Public ReadOnly Property HasRows As Boolean
-            Get
-                Return mdr.HasRows
-            End Get
-        End Property
-
-        Public ReadOnly Property FieldCount As Integer
-            Get
-                Return mdr.FieldCount
-            End Get
-        End Property
-
         Default Public ReadOnly Property Item(ByVal intIndex As Integer) As Object
             Get
                 Return OracleSql.fncNumber(mdr.GetValue(intIndex))
@@ -211,14 +194,6 @@ Namespace Oracle.DataAccess.Client
                 Return OracleSql.fncNumber(mdr.GetValue(mdr.GetOrdinal(strName)))
             End Get
         End Property
-
-        Public Function IsDBNull(ByVal intIndex As Integer) As Boolean
-            Return mdr.IsDBNull(intIndex)
-        End Function
-
-        Public Function GetName(ByVal intIndex As Integer) As String
-            Return mdr.GetName(intIndex).ToUpperInvariant()
-        End Function
 
         Public Sub Close()
             mdr.Close()
