@@ -62,11 +62,15 @@ Namespace GrapeCity.Win.MultiRow
         Friend mgrdOwner As GcMultiRow
 
         ' Mono の NumericUpDown は中の TextBox のダブルクリックを自分の DoubleClick にしないので渡す
-        ' (.NET は自分で渡している)
+        ' (.NET は自分で渡している)。また中の TextBox (Fill) が先に並べられて上下ボタンの下まで広がり、
+        ' 右寄せの数字がボタンに隠れるので、TextBox を子の先頭にしてボタンの後に並べさせる
         Public Sub New()
             If Type.GetType("Mono.Runtime") Is Nothing Then Exit Sub
             For Each ctlChild As Control In Me.Controls
-                If TypeOf ctlChild Is TextBoxBase Then AddHandler ctlChild.DoubleClick, Sub(sender, e) Me.OnDoubleClick(e)
+                If TypeOf ctlChild Is TextBoxBase Then
+                    AddHandler ctlChild.DoubleClick, Sub(sender, e) Me.OnDoubleClick(e)
+                    Me.Controls.SetChildIndex(ctlChild, 0)
+                End If
             Next
         End Sub
 
@@ -79,18 +83,6 @@ Namespace GrapeCity.Win.MultiRow
             End If
             MyBase.OnValidating(e)
         End Sub
-
-        ' .NET と同じく、打った文字を読む時に値にする (Mono の Value は打った文字を読まない)
-        Public Shadows Property Value As Decimal
-            Get
-                Dim decValue As Decimal
-                If Decimal.TryParse(Me.Text.Replace(",", "").Trim, decValue) Then Return Math.Min(Math.Max(decValue, Minimum), Maximum)
-                Return MyBase.Value
-            End Get
-            Set(value As Decimal)
-                MyBase.Value = value
-            End Set
-        End Property
 
         ' ホイールで値を変えない
         Protected Overrides Sub OnMouseWheel(e As MouseEventArgs)

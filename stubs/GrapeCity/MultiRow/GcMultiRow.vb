@@ -367,6 +367,7 @@ Namespace GrapeCity.Win.MultiRow
                 .Value = Math.Min(Math.Max(decValue, objCell.Minimum), objCell.Maximum)
                 ' 前のセルで打たれた文字が残らないよう、表示も書き直す
                 .Text = .Value.ToString(If(objCell.ThousandsSeparator, "N", "F") & objCell.DecimalPlaces.ToString, CultureInfo.CurrentCulture)
+                .Select(0, .Text.Length)                        '打てば置き換わるよう全体を選ぶ
             End With
             mcelEdit = objCell
             Call subPlaceEditor()
