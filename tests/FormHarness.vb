@@ -132,15 +132,38 @@ Public Module FormHarness
         Call subPump(50)
     End Sub
 
-    '--- 明細のセルに入力して Enter (CellValidating が走る)
+    '--- 明細のセルに打ち込んで Enter (CellValidating が走る)
     Public Sub subTypeCell(ByVal mrs As GcMultiRow, ByVal intRow As Integer, ByVal strCell As String, ByVal strText As String)
         mrs.Focus()
         mrs.CurrentCellPosition = New CellPosition(intRow, strCell)
         Call subPump(20)
-        mrs.EditingControl.Text = strText
-        SelectionActions.MoveToNextCell.Execute(mrs)
-        Call subPump(50)
+        Call subTypeKeys(mrs, strText & vbCr)
     End Sub
+
+    '--- 打鍵: メッセージループと同じく、ctl の中のフォーカスのあるコントロールへ WM_KEYDOWN を
+    '    PreProcessControlMessage (ショートカット、Enter) に通してから WndProc へ、続いて WM_CHAR, WM_KEYUP
+    '    ("+" はテンキーの +、vbCr は Enter)
+    Public Sub subTypeKeys(ByVal ctl As Control, ByVal strKeys As String)
+        Dim mtdWndProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
+        For Each chrKey As Char In strKeys
+            Dim ctlFocus As Control = fncFocused(ctl)
+            Dim intKey As Integer = If(chrKey = "+"c, CInt(Keys.Add), AscW(chrKey))
+            Dim blnDone As Boolean = False
+            For Each intMsg As Integer In {&H100, &H102, &H101}     'WM_KEYDOWN, WM_CHAR, WM_KEYUP
+                If intMsg = &H102 AndAlso blnDone Then Continue For  '処理されたキーは文字にならない
+                Dim msg As Message = Message.Create(ctlFocus.Handle, intMsg, New IntPtr(If(intMsg = &H102, AscW(chrKey), intKey)), IntPtr.Zero)
+                blnDone = ctlFocus.PreProcessControlMessage(msg) = PreProcessControlState.MessageProcessed
+                If Not blnDone Then mtdWndProc.Invoke(ctlFocus, New Object() {msg})
+            Next
+            Call subPump(20)
+        Next
+        Call subPump(30)
+    End Sub
+
+    Private Function fncFocused(ByVal ctl As Control) As Control
+        If ctl.Focused Then Return ctl
+        Return ctl.Controls.Cast(Of Control).Select(Function(c) fncFocused(c)).FirstOrDefault(Function(c) c IsNot Nothing)
+    End Function
 
     '--- F キーを押す (13..24 は Shift+F1..F12、キーボードの F13..F24 と同じ)
     Public Sub subKey(ByVal frm As Form, ByVal intKey As Integer)

@@ -66,6 +66,13 @@ Public Class MainGridToolTests
         Call subPump(20)
     End Sub
 
+    '--- 断られて残った 1 行目の商品コードを BackSpace で消して打ち直す
+    Private Shared Sub subRetype(ByVal frm As frmH0302NS, ByVal strJAN As String)
+        frm.mrsMeisai.Focus()
+        Call subTypeKeys(frm.mrsMeisai, New String(ControlChars.Back, frm.mrsMeisai.EditingControl.Text.Length))
+        Call subTypeCell(frm.mrsMeisai, 0, "JAN", strJAN)
+    End Sub
+
     <Fact>
     Public Sub Grid_SearchEosAndQuickRegistration_FillLines()
         Call subSeedTool()
@@ -90,8 +97,7 @@ Public Class MainGridToolTests
 
             '--- "+": EOS コード → JAN
             Call subGoCell(frm, 2, "JAN")
-            frm.mrsMeisai.EditingControl.Text = "12345"
-            Call subPress(frm.mrsMeisai.EditingControl, Keys.Add)
+            Call subTypeKeys(frm.mrsMeisai, "12345+")
             Assert.Equal(4901234567894D, CDec(frm.mrsMeisai(2, "JAN").Value))
             Assert.Equal("りんごジュース", frm.mrsMeisai(2, "JAN_NM").Value)
             Assert.Equal("EOSｺｰﾄﾞ: 12345", frm.mrsMeisai(2, "EOS").Value)
@@ -115,6 +121,7 @@ Public Class MainGridToolTests
             Assert.Equal("4909999999996,0,4901234567894,4901111111118", String.Join(",", _
                 fncCol("SELECT JAN FROM SITZM WHERE KAISYA = 1 AND DENP = 6001 ORDER BY GYO")))
             Assert.Equal("2,2,1,1", String.Join(",", fncCol("SELECT BUMON FROM SITZM WHERE KAISYA = 1 AND DENP = 6001 ORDER BY GYO")))
+            Assert.Equal("1,1,1,2", String.Join(",", fncCol("SELECT KOSU FROM SITZM WHERE KAISYA = 1 AND DENP = 6001 ORDER BY GYO")))
         Finally
             frm.Close()
         End Try
@@ -126,17 +133,16 @@ Public Class MainGridToolTests
         Dim frm As frmH0302NS = fncOpenSlip(6002)
         Try
             Call subGoCell(frm, 0, "JAN")
-            frm.mrsMeisai.EditingControl.Text = "99999"
-            Call subPress(frm.mrsMeisai.EditingControl, Keys.Add)
+            Call subTypeKeys(frm.mrsMeisai, "99999+")
             Assert.Equal({"このＥＯＳコードはありません"}, glstMsg)
             Assert.Equal("", frm.mrsMeisai(0, "EOS").Value & "")
 
             '--- 簡易登録を取り消すと行は入らず、商品も増えない
-            Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901111111118")
+            Call subRetype(frm, "4901111111118")
             Assert.Equal("JAN", frm.mrsMeisai.CurrentCell.Name)
             Assert.Equal("", frm.mrsMeisai(0, "JAN_NM").Value & "")
             Assert.Equal(0D, fncDec("SELECT COUNT(*) FROM SYOHN WHERE KAISYA = 1 AND CD = 4901111111118"))
-            Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901234567894")       ' 閉じられるように直す
+            Call subRetype(frm, "4901234567894")       ' 閉じられるように直す
         Finally
             frm.Close()
         End Try
@@ -154,7 +160,7 @@ Public Class MainGridToolTests
             Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901111111118")
             Assert.Equal({"商品 未登録"}, glstMsg)
             Assert.Equal("JAN", frm.mrsMeisai.CurrentCell.Name)
-            Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901234567894")
+            Call subRetype(frm, "4901234567894")
         Finally
             frm.Close()
         End Try
