@@ -83,10 +83,6 @@ Namespace GrapeCity.Win.MultiRow
             End If
             MyBase.OnValidating(e)
         End Sub
-
-        ' ホイールで値を変えない
-        Protected Overrides Sub OnMouseWheel(e As MouseEventArgs)
-        End Sub
     End Class
 
 End Namespace

@@ -364,12 +364,10 @@ Namespace GrapeCity.Win.MultiRow
         Inherits EventArgs
 
         Public ReadOnly RowIndex As Integer
-        Public ReadOnly CellIndex As Integer
         Public ReadOnly CellName As String
 
-        Public Sub New(intRow As Integer, intCell As Integer, strName As String)
+        Public Sub New(intRow As Integer, strName As String)
             RowIndex = intRow
-            CellIndex = intCell
             CellName = strName
         End Sub
     End Class
@@ -378,13 +376,11 @@ Namespace GrapeCity.Win.MultiRow
         Inherits CancelEventArgs
 
         Public ReadOnly RowIndex As Integer
-        Public ReadOnly CellIndex As Integer
         Public ReadOnly CellName As String
         Public ReadOnly FormattedValue As Object
 
-        Public Sub New(intRow As Integer, intCell As Integer, strName As String, objFormatted As Object)
+        Public Sub New(intRow As Integer, strName As String, objFormatted As Object)
             RowIndex = intRow
-            CellIndex = intCell
             CellName = strName
             FormattedValue = objFormatted
         End Sub

@@ -286,7 +286,7 @@ Namespace GrapeCity.Win.MultiRow
             If intRow = mintRow AndAlso intCol = mintCol Then Return True
             If Not blnValidated AndAlso Not fncValidateEdit() Then Return False
             If mintRow >= 0 AndAlso mintRow < mlstRows.Count Then
-                RaiseEvent CellLeave(Me, New CellEventArgs(mintRow, mintCol, mlstRows(mintRow).Cells(mintCol).Name))
+                RaiseEvent CellLeave(Me, New CellEventArgs(mintRow, mlstRows(mintRow).Cells(mintCol).Name))
             End If
             blnFocus = blnClick OrElse Me.ContainsFocus
             Call subCloseEditor()
@@ -306,7 +306,7 @@ Namespace GrapeCity.Win.MultiRow
                 mblnMoving = False
             End Try
             Call subBeginEdit(blnFocus)
-            RaiseEvent CellEnter(Me, New CellEventArgs(intRow, intCol, mlstRows(intRow).Cells(intCol).Name))
+            RaiseEvent CellEnter(Me, New CellEventArgs(intRow, mlstRows(intRow).Cells(intCol).Name))
             Return True
         End Function
 
@@ -315,7 +315,7 @@ Namespace GrapeCity.Win.MultiRow
             Dim e As CellValidatingEventArgs
 
             If mcelEdit Is Nothing OrElse mblnValidating Then Return True
-            e = New CellValidatingEventArgs(mintRow, mintCol, mcelEdit.Name, fncEditValue().ToString(CultureInfo.CurrentCulture))
+            e = New CellValidatingEventArgs(mintRow, mcelEdit.Name, fncEditValue().ToString(CultureInfo.CurrentCulture))
             mblnValidating = True
             Try
                 RaiseEvent CellValidating(Me, e)
@@ -507,7 +507,7 @@ Namespace GrapeCity.Win.MultiRow
                     End If
                 Case Keys.Space
                     If mcelEdit Is Nothing AndAlso TypeOf CurrentCell Is CheckBoxCell AndAlso Not mblnReadOnly Then
-                        RaiseEvent CellContentClick(Me, New CellEventArgs(mintRow, mintCol, CurrentCell.Name))
+                        RaiseEvent CellContentClick(Me, New CellEventArgs(mintRow, CurrentCell.Name))
                         Return True
                     End If
             End Select
@@ -537,7 +537,7 @@ Namespace GrapeCity.Win.MultiRow
                 If Not fncMoveTo(intRow, intCol, True) Then Exit Sub
             End If
             If TypeOf mlstRows(intRow).Cells(intCol) Is CheckBoxCell AndAlso Not mblnReadOnly Then
-                RaiseEvent CellContentClick(Me, New CellEventArgs(intRow, intCol, mlstRows(intRow).Cells(intCol).Name))
+                RaiseEvent CellContentClick(Me, New CellEventArgs(intRow, mlstRows(intRow).Cells(intCol).Name))
             End If
         End Sub
 
