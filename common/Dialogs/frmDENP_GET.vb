@@ -35,8 +35,6 @@ Namespace frmDENP_GET
         Public gintOut連番 As Integer
 
         Private grdList As DataGridView
-        Private btnOK As Button
-        Private btnCancel As Button
 
         Public Sub New()
             Me.Text = "伝票検索"
@@ -44,11 +42,7 @@ Namespace frmDENP_GET
             Me.Size = New Size(640, 480)
 
             grdList = fncNewGrid(Me)
-            btnOK = fncNewButton("ＯＫ")
-            Call subWirePick(grdList, btnOK, AddressOf subPick)
-            btnCancel = fncNewButton("キャンセル", DialogResult.Cancel)
-            fncNewButtons(Me, btnCancel, btnOK)
-            Me.CancelButton = btnCancel
+            Call subWirePick(Me, grdList, AddressOf subPick)
         End Sub
 
         '*****************************************************************************************************

@@ -51,8 +51,6 @@ Namespace frmMASTER_GET
         Private txtFrom1 As TextBox
         Private txtTo1 As TextBox
         Private WithEvents btnSearch As Button
-        Private btnOK As Button
-        Private btnCancel As Button
 
         Public Sub New()
             Me.Text = "マスター参照"
@@ -79,11 +77,7 @@ Namespace frmMASTER_GET
             pnlCond.Controls.AddRange(New Control() {lblCond1, txtFrom1, lblTo, txtTo1, btnSearch})
             Me.Controls.Add(pnlCond)
 
-            btnOK = fncNewButton("ＯＫ")
-            Call subWirePick(grdList, btnOK, AddressOf subPick)
-            btnCancel = fncNewButton("キャンセル", DialogResult.Cancel)
-            fncNewButtons(Me, btnCancel, btnOK)
-            Me.CancelButton = btnCancel
+            Call subWirePick(Me, grdList, AddressOf subPick)
         End Sub
 
         '*****************************************************************************************************

@@ -35,8 +35,6 @@ Namespace frmSYOHN_SELECT
         Private txtNM As TextBox
         Private lblSiire As Label
         Private WithEvents btnSearch As Button
-        Private btnOK As Button
-        Private btnCancel As Button
 
         Public Sub New()
             Me.Text = "商品検索"
@@ -57,11 +55,7 @@ Namespace frmSYOHN_SELECT
             Me.Controls.Add(pnl)
             Me.AcceptButton = btnSearch
 
-            btnOK = fncNewButton("ＯＫ")
-            Call subWirePick(grdList, btnOK, AddressOf subPick)
-            btnCancel = fncNewButton("キャンセル", DialogResult.Cancel)
-            fncNewButtons(Me, btnCancel, btnOK)
-            Me.CancelButton = btnCancel
+            Call subWirePick(Me, grdList, AddressOf subPick)
         End Sub
 
         '*****************************************************************************************************

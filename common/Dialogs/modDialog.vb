@@ -74,8 +74,12 @@ Friend Module modDialog
         Return grd
     End Function
 
-    '--- 一覧から選ぶ: ＯＫ、ダブルクリック、Enter で subPick
-    Friend Sub subWirePick(ByVal grd As DataGridView, ByVal btnOK As Button, ByVal subPick As Action)
+    '--- 一覧から選ぶ: ＯＫ・キャンセルのボタンを置き、ＯＫ、ダブルクリック、Enter で subPick
+    Friend Sub subWirePick(ByVal frm As Form, ByVal grd As DataGridView, ByVal subPick As Action)
+        Dim btnOK As Button = fncNewButton("ＯＫ")
+        Dim btnCancel As Button = fncNewButton("キャンセル", DialogResult.Cancel)
+        fncNewButtons(frm, btnCancel, btnOK)
+        frm.CancelButton = btnCancel
         AddHandler btnOK.Click, Sub(sender As Object, e As EventArgs) subPick()
         AddHandler grd.CellDoubleClick, Sub(sender As Object, e As DataGridViewCellEventArgs)
                                             If e.RowIndex >= 0 Then subPick()
