@@ -21,13 +21,13 @@ Public Module FormHarness
 
     '--- モーダル画面への応答
     Private Sub mtmrAnswer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles mtmrAnswer.Tick
-        ' A form shown again (default instances, gFrmMs_Get) is answered again once it has closed.
-        mlstSeen.RemoveAll(Function(f) f.IsDisposed OrElse Not f.Visible)
         Dim lstForm As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList
         lstForm.Reverse()
         For Each frm As Form In lstForm
             If frm.Modal AndAlso frm.Visible AndAlso Not mlstSeen.Contains(frm) Then
                 mlstSeen.Add(frm)
+                ' A form shown again (default instances, gFrmMs_Get) is answered again once it has closed.
+                AddHandler frm.FormClosed, Sub() mlstSeen.Remove(frm)
                 Dim fld As FieldInfo = frm.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 If fld IsNot Nothing Then
                     glstMsg.Add(CStr(fld.GetValue(frm)))
