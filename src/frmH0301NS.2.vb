@@ -83,8 +83,8 @@ Partial Public Class frmH0301NS
                         strMsg = "伝票番号 : " & txtDenp.Text & " を新規登録しました。"
                     Else
                         ' If the purchase-order update fails, the slip just inserted is deleted
-                        ' again, and the result of that delete becomes the return value.
-                        fnc実行処理 = gobjSITZ.FncSITZ_Delete_Syori()
+                        ' again, and the run still reports failure.
+                        Call gobjSITZ.FncSITZ_Delete_Syori()
                     End If
                 End If
 
@@ -100,6 +100,10 @@ Partial Public Class frmH0301NS
                     End If
                 End If
                 strMsg = "伝票番号 : " & txtDenp.Text & " を変更登録しました。"
+
+            Case 処理Mode.削除
+                fnc実行処理 = gobjSITZ.FncSITZ_Delete_Syori()
+                strMsg = "伝票番号 : " & txtDenp.Text & " を削除しました。"
         End Select
 
         ' Success is shown in panel slot 5; failure shows a message box and clears the panel.
@@ -383,11 +387,12 @@ Partial Public Class frmH0301NS
         strMyXmlPass = gstrAPL_PATH & C_FILE_MyXML
 
         Dim xmlSerial As New System.Xml.Serialization.XmlSerializer(GetType(XmlData))
-        ' The file is decoded with the system ANSI code page, whatever its XML declaration says.
-        Dim stReader As New System.IO.StreamReader(strMyXmlPass, System.Text.Encoding.Default)
-        ' Any exception while deserializing, converting or applying the definitions ends the whole
-        ' program after the message.
+        Dim stReader As System.IO.StreamReader = Nothing
+        ' Any exception while opening, deserializing, converting or applying the definitions ends
+        ' the whole program after the message.
         Try
+            ' The file is decoded with the system ANSI code page, whatever its XML declaration says.
+            stReader = New System.IO.StreamReader(strMyXmlPass, System.Text.Encoding.Default)
             'XMLファイルから読み込み、逆シリアル化
             mXml画面定義 = CType(xmlSerial.Deserialize(stReader), XmlData)
             stReader.Close()
@@ -397,7 +402,7 @@ Partial Public Class frmH0301NS
             sub画面項目セット処理()
         Catch ex As Exception
             '開けなかったときの処理
-            stReader.Close()
+            If stReader IsNot Nothing Then stReader.Close()
             Dim msg As String
             msg = "運用設定情報の取得エラー" & vbCrLf & "プログラムを終了します"
             MessageBox.Show(msg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Warning)

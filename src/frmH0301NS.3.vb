@@ -412,7 +412,6 @@ Partial Public Class frmH0301NS
         ' order as the rows of gdtbTENPO.
         txtTenpo.Text = gdtbTENPO.Rows(cboTenpo.SelectedIndex).Item("CD").ToString
         lblTenpoNM.Text = gdtbTENPO.Rows(cboTenpo.SelectedIndex).Item("NM").ToString
-        cboTenpo.Width -= lblTenpoNM.Width
         txtH_Denp.Focus()
     End Sub
     Private Sub cboSiire_DropDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboSiire.DropDown
@@ -441,12 +440,10 @@ Partial Public Class frmH0301NS
     Private Sub cboTanto_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTanto.SelectionChangeCommitted
         txtTanto.Text = gdtbTANTO.Rows(cboTanto.SelectedIndex).Item("CD").ToString
         lblTantoNM.Text = gdtbTANTO.Rows(cboTanto.SelectedIndex).Item("NM").ToString
-        cboTanto.Width -= lblTantoNM.Width
         txtBiko.Focus()
     End Sub
     Private Sub cboTyouai_DropDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTyouai.DropDown
-        ' The extra 20 must match the amount subtracted when the list closes and when a selection
-        ' is committed.
+        ' The extra 20 must match the amount subtracted when the list closes.
         cboTyouai.Width += lblTyouaiNM.Width + 20
     End Sub
     Private Sub cboTyouai_DropDownClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTyouai.DropDownClosed
@@ -456,7 +453,6 @@ Partial Public Class frmH0301NS
     Private Sub cboTyouai_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTyouai.SelectionChangeCommitted
         txtTyouai.Text = gdtbTYOUAI.Rows(cboTyouai.SelectedIndex).Item("CD").ToString
         lblTyouaiNM.Text = gdtbTYOUAI.Rows(cboTyouai.SelectedIndex).Item("NM").ToString
-        cboTyouai.Width -= lblTyouaiNM.Width + 20
         txtSDate.Focus()
     End Sub
     Private Sub txtSDate_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSDate.DoubleClick

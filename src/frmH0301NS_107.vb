@@ -371,55 +371,56 @@ Partial Public Class frmH0301NS
                 mblnFkeyUse(11) = True 'Clear
                 subFkey_Function()  'ファンクションキー表示設定、Mode設定 -> Fkey必須
             Case 9  '未入荷
-                Dim frmF As New frm未入荷選択
-                Dim intTempRow As Integer
-                Dim strWarnMSG As String
-                With frmF
-                    ' Row count before the pull-in, used below to choose where focus goes.
-                    intTempRow = mrsMeisai.RowCount  '現在行数
-                    strWarnMSG = ""
-                    .mintTenpo = fncCheck_CInt(txtTenpo.Text)
-                    .mintSiire = fncCheck_CInt(txtSiire.Text)
-                    .mMrs = mrsMeisai
+                Using frmF As New frm未入荷選択
+                    Dim intTempRow As Integer
+                    Dim strWarnMSG As String
+                    With frmF
+                        ' Row count before the pull-in, used below to choose where focus goes.
+                        intTempRow = mrsMeisai.RowCount  '現在行数
+                        strWarnMSG = ""
+                        .mintTenpo = fncCheck_CInt(txtTenpo.Text)
+                        .mintSiire = fncCheck_CInt(txtSiire.Text)
+                        .mMrs = mrsMeisai
 
-                    ' Zero counts as no entry; the dialog needs both store and supplier.
-                    If .mintTenpo = 0 Then
-                        strWarnMSG = mXml画面定義.XmlTENPO & "番号の入力がありません。"
-                        MessageBox.Show(strWarnMSG, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                        txtTenpo.Focus()
-                        Exit Sub
+                        ' Zero counts as no entry; the dialog needs both store and supplier.
+                        If .mintTenpo = 0 Then
+                            strWarnMSG = mXml画面定義.XmlTENPO & "番号の入力がありません。"
+                            MessageBox.Show(strWarnMSG, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                            txtTenpo.Focus()
+                            Exit Sub
+                        End If
+
+                        If .mintSiire = 0 Then
+                            strWarnMSG = mXml画面定義.XmlSIIRE & "の入力がありません"
+                            MessageBox.Show(strWarnMSG, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                            txtSiire.Focus()
+                            Exit Sub
+                        End If
+                    End With
+                    ' Only a Yes result changes the screen; store and supplier are then locked so the
+                    ' pulled rows keep matching the header they were pulled for.
+                    If frmF.ShowDialog() = Windows.Forms.DialogResult.Yes Then
+                        Me.Refresh()     '変更が多かったので再描画
+                        subTotal_Mrs(True) '集計
+                        mblnAction未入荷 = True
+                        ' mblnAction未入荷 is True here, so in new mode F9 stays usable after this call.
+                        sub処理区分Fkey設定(genmMode)
+
+                        '仕入先ヘッダーの変更不可
+                        txtTenpo.Enabled = False
+                        cboTenpo.Enabled = False
+                        txtSiire.Enabled = False
+                        cboSiire.Enabled = False
+
+                        If intTempRow = 0 Then  '項目入力に行ってしまう
+                            txtTanto.Focus()
+                        Else
+                            mrsMeisai.Focus()
+                            SelectionActions.MoveToLastRow.Execute(mrsMeisai)
+
+                        End If
                     End If
-
-                    If .mintSiire = 0 Then
-                        strWarnMSG = mXml画面定義.XmlSIIRE & "の入力がありません"
-                        MessageBox.Show(strWarnMSG, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                        txtSiire.Focus()
-                        Exit Sub
-                    End If
-                End With
-                ' Only a Yes result changes the screen; store and supplier are then locked so the
-                ' pulled rows keep matching the header they were pulled for.
-                If frmF.ShowDialog() = Windows.Forms.DialogResult.Yes Then
-                    Me.Refresh()     '変更が多かったので再描画
-                    subTotal_Mrs(True) '集計
-                    mblnAction未入荷 = True
-                    ' mblnAction未入荷 is True here, so in new mode F9 stays usable after this call.
-                    sub処理区分Fkey設定(genmMode)
-
-                    '仕入先ヘッダーの変更不可
-                    txtTenpo.Enabled = False
-                    cboTenpo.Enabled = False
-                    txtSiire.Enabled = False
-                    cboSiire.Enabled = False
-
-                    If intTempRow = 0 Then  '項目入力に行ってしまう
-                        txtTanto.Focus()
-                    Else
-                        mrsMeisai.Focus()
-                        SelectionActions.MoveToLastRow.Execute(mrsMeisai)
-
-                    End If
-                End If
+                End Using
             Case 11 '選択
                 If fnc検索_FrmDENP_GET() = True Then
                     Dim lngDenp As Integer
@@ -474,7 +475,7 @@ Partial Public Class frmH0301NS
                     Call sub画面項目セット処理()
                     Call sub画面初期化(True)
                 End If
-                frmS = Nothing
+                frmS.Dispose()
                 CntFP.cntsubFP_Disp(1)
                 Call subSetFocus_KeyControl()
 

@@ -855,7 +855,7 @@ Partial Public Class frmH0302NS
                     Call sub画面項目セット処理()
                     Call sub画面初期化(True)
                 End If
-                objfrm設定 = Nothing
+                objfrm設定.Dispose()
 
                 CntFP.cntsubFP_Disp(1)
 

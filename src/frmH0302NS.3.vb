@@ -418,9 +418,9 @@ Partial Public Class frmH0302NS
                     blnRtn = gobjSITZ.FncSITZ_Update_Syori()
                 End If
 
-                '発注変更時処理
-                If lblHDenpNM.Visible = True Then
-                    fncUpdateHacyu0302(enmMode)
+                '発注変更時処理 (伝票が保存された時だけ)
+                If blnRtn AndAlso lblHDenpNM.Visible = True Then
+                    blnRtn = fncUpdateHacyu0302(enmMode)
                 End If
 
                 strMSG = "伝票番号 :   " & txtDenp.Text & " を変更登録しました。"
@@ -430,9 +430,9 @@ Partial Public Class frmH0302NS
                 blnRtn = gobjSITZ.FncSITZ_Delete_Syori()
 
                 strMSG = "伝票番号 :   " & txtDenp.Text & " を削除しました。"
-                '発注変更時処理
-                If lblHDenpNM.Visible = True Then
-                    fncUpdateHacyu0302(enmMode)
+                '発注変更時処理 (伝票が削除された時だけ)
+                If blnRtn AndAlso lblHDenpNM.Visible = True Then
+                    blnRtn = fncUpdateHacyu0302(enmMode)
                 End If
         End Select
         If blnRtn Then

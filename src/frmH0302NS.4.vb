@@ -182,8 +182,9 @@ Partial Public Class frmH0302NS
     Private Sub subXml_画面定義_Read()
         Dim strPATH As String = gstrAPL_PATH + C_FILE_MyXML
         Dim serializer As New XmlSerializer(GetType(XmlData))
-        Dim sr As New System.IO.StreamReader(strPATH, System.Text.Encoding.Default)
+        Dim sr As System.IO.StreamReader = Nothing
         Try
+            sr = New System.IO.StreamReader(strPATH, System.Text.Encoding.Default)
             ' XML をデシリアライズ逆シリアル化する 
             mXml画面定義 = CType(serializer.Deserialize(sr), XmlData)
             'ファイルを閉じる
@@ -194,9 +195,9 @@ Partial Public Class frmH0302NS
             sub画面項目セット処理()
         Catch oExcept As Exception
             'ファイルを閉じる
-            sr.Close()
+            If sr IsNot Nothing Then sr.Close()
 
-            ' Any failure while reading, converting or applying the settings lands here. End then
+            ' Any failure while opening, reading, converting or applying the settings lands here. End then
             ' stops the whole application at once, without the normal form closing events.
             Dim strMSG As String = "運用設定情報の取得エラー" & vbCrLf & "プログラムを終了します"
             MessageBox.Show(strMSG, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)

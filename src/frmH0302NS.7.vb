@@ -18,8 +18,8 @@ Partial Public Class frmH0302NS
 		gobjBumon.mudtBUMON(0).mintCD = intBUMON
 		blnRtn = gobjBumon.fnc部門_get()
 		If blnRtn = True Then
-			' In new mode this only validates. The name and tax cells are not filled, and intTKBN
-			' stays 0. When several checks fail, only the last message assigned is shown.
+			' New mode first checks the department kind. When several checks fail, only the last
+			' message assigned is shown.
 			If genmMode = 処理Mode.新規 Then
 				If gobjBumon.mudtBUMON(0).mintIKUBN = 2 Then
 					strErrMsg = "消化仕入の部門は 登録出来ません。"
@@ -33,26 +33,25 @@ Partial Public Class frmH0302NS
 						strErrMsg = "委託の部門です。 登録出来ません。"
 					End If
 				End If
-			Else
-				mrsMeisai(intMRow, "BUMON_NM").Value = gobjBumon.mudtBUMON(0).mstrNM
-				'--------------------------------
-				If lblSOUGAKU.Text.Trim() <> "" And gobjBumon.mudtBUMON(0).mintSIRTAX <> 2 Then		'税コード非課税以外
-					intTKBN = 1 	'内税 
-				Else
-					intTKBN = gobjBumon.mudtBUMON(0).mintSIRTAX
-				End If
-				'-------------------------------
-				Select Case intTKBN
-					Case 0
-						mrsMeisai(intMRow, "TAX").Value = "外税"
-					Case 1
-						mrsMeisai(intMRow, "TAX").Value = "内税"
-					Case 2
-						mrsMeisai(intMRow, "TAX").Value = "非課税"
-					Case Else
-						strErrMsg = gstrMsg税区分不正
-				End Select
 			End If
+			mrsMeisai(intMRow, "BUMON_NM").Value = gobjBumon.mudtBUMON(0).mstrNM
+			'--------------------------------
+			If lblSOUGAKU.Text.Trim() <> "" And gobjBumon.mudtBUMON(0).mintSIRTAX <> 2 Then		'税コード非課税以外
+				intTKBN = 1 	'内税 
+			Else
+				intTKBN = gobjBumon.mudtBUMON(0).mintSIRTAX
+			End If
+			'-------------------------------
+			Select Case intTKBN
+				Case 0
+					mrsMeisai(intMRow, "TAX").Value = "外税"
+				Case 1
+					mrsMeisai(intMRow, "TAX").Value = "内税"
+				Case 2
+					mrsMeisai(intMRow, "TAX").Value = "非課税"
+				Case Else
+					strErrMsg = gstrMsg税区分不正
+			End Select
 		Else
 			strErrMsg = gstrMsg部門未登録
 		End If
@@ -455,10 +454,9 @@ Partial Public Class frmH0302NS
 		gudtGoukei.decTUKEI = lngTUKEI
 		gudtGoukei.decTUKEIS = lngTUKEIS
 		gudtGoukei.decTUKEIN = lngTUKEIN
-		' CDec throws on empty or non-numeric text, so both boxes must hold a number here.
-		' subTotal_ALL fills blanks with "0" only afterwards.
-		gudtGoukei.decNEBIKI = CDec(txtNEBIK.Text)
-		gudtGoukei.decSORYO = CDec(txtUnsou.Text)
+		' A blank box counts as 0; subTotal_ALL fills blanks with "0" afterwards.
+		gudtGoukei.decNEBIKI = CDec(fncCheck_CLng(txtNEBIK.Text))
+		gudtGoukei.decSORYO = CDec(fncCheck_CLng(txtUnsou.Text))
 		' Tax comes from the text box rather than lngTAXKIN, so a hand-edited tax wins over the
 		' calculated one.
 		gudtGoukei.decTAXKIN = CDec(fncCheck_CLng(txtTAX.Text))

@@ -313,6 +313,7 @@ Partial Public Class frmH0302NS
 
         'IN 
         ShowSyohn_Quick = frmNewForm.gblnOutFlag
+        frmNewForm.Dispose()
 
     End Function
 
@@ -414,10 +415,12 @@ Partial Public Class frmH0302NS
         End If
 
         ' Shorter input is right-padded to ten digits and prefixed, giving twelve: "12345" becomes
-        ' "221234500000". That value is then passed to fncＪＡＮ_Chk_Add and replaced by its
-        ' mlngOutJAN.
-        strJanValue = strJanValue.PadRight(10, "0")
-        strJanValue = "22" + strJanValue
+        ' "221234500000". That value, or twelve digits starting "22" as typed, is then passed to
+        ' fncＪＡＮ_Chk_Add and replaced by its mlngOutJAN.
+        If strJanValue.Length < 12 Then
+            strJanValue = strJanValue.PadRight(10, "0")
+            strJanValue = "22" + strJanValue
+        End If
 
         gobj共通JAN.mlngInJAN = CType(strJanValue, System.Int64)
 

@@ -143,6 +143,12 @@ Public Class MainGridToolTests
             Assert.Equal("", frm.mrsMeisai(0, "JAN_NM").Value & "")
             Assert.Equal(0D, fncDec("SELECT COUNT(*) FROM SYOHN WHERE KAISYA = 1 AND CD = 4901111111118"))
             Call subRetype(frm, "4901234567894")       ' 閉じられるように直す
+
+            '--- 頭 22 の 12 桁はチェックデジットを付けた 13 桁で引く
+            fncSQL("INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, BUMON, SIIRE, DKIN, UKIN) VALUES (1, 1, 2200000000019, '量り売り', 1, 10, 100, 150)")
+            Call subTypeCell(frm.mrsMeisai, 1, "JAN", "220000000001")
+            Assert.Equal(2200000000019D, CDec(frm.mrsMeisai(1, "JAN").Value))
+            Assert.Equal("量り売り", frm.mrsMeisai(1, "JAN_NM").Value)
         Finally
             frm.Close()
         End Try

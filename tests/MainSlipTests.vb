@@ -109,13 +109,19 @@ Public Class MainSlipTests
             '部門行 (JAN 0 → 部門へ)
             Call subTypeCell(frm.mrsMeisai, 1, "JAN", "0")
             Call subTypeCell(frm.mrsMeisai, 1, "BUMON", "2")
+            Assert.Equal("雑貨", frm.mrsMeisai(1, "BUMON_NM").Value)
+            Assert.Equal("外税", frm.mrsMeisai(1, "TAX").Value)
             Call subTypeCell(frm.mrsMeisai, 1, "KOSU", "1")
             Call subTypeCell(frm.mrsMeisai, 1, "DKIN", "500")
             'セット商品
             Call subTypeCell(frm.mrsMeisai, 2, "JAN", C_SET)
             Call subTypeCell(frm.mrsMeisai, 2, "KOSU", "2")
             Assert.Equal("1,300", frm.lblTDkei.Text)
-            Call subKey(frm, 12)
+            '値引を消して、その欄のまま F12
+            frm.txtNEBIK.Focus()
+            Call subTypeKeys(frm.txtNEBIK, ControlChars.Back)
+            Assert.Equal("", frm.txtNEBIK.Text)
+            Call subSendKey(frm.txtNEBIK, Keys.F12)
 
             Assert.Empty(glstMsg)
             Assert.Equal(1D, fncDec("SELECT COUNT(*) FROM SITZT WHERE KAISYA = 1 AND DENP = " & intDenp & " AND TDKEIN = 1300"))
@@ -201,6 +207,30 @@ Public Class MainSlipTests
             '入荷数 3 + (5 - 3)
             Assert.Equal(5D, fncDec("SELECT SIKOSU FROM HACYM WHERE KAISYA = 1 AND DENP = 7001 AND GYO = 1"))
             Assert.Equal(5001D, fncDec("SELECT SIDENP FROM HACYM WHERE KAISYA = 1 AND DENP = 7001 AND GYO = 1"))
+        Finally
+            frm.Close()
+        End Try
+    End Sub
+
+    '*** 変更 (見出変更あり、SNAME 312): マスターに無い行があれば保存されず、発注の入荷数も動かない
+    <Fact>
+    Public Sub ChangeSlip_LineNotInMaster_NeitherSlipNorOrderChange()
+        Call subSeed()
+        fncSQL("INSERT INTO SNAME (KAISYA, MAIN, SUB, VALUE1) VALUES (1, 999, 312, 1)")
+        Dim frm As frmH0302NS = fncOpenMain()
+        Try
+            Call subNewSlip(frm, "5001", C_JAN, "3", C_CUP, "1")
+            Call subLinkOrder()
+            fncSQL("UPDATE SYOHN SET DELDATE = 20240101 WHERE KAISYA = 1 AND CD = " & C_CUP)
+            Call subKey(frm, 7)
+            Call subPickSlip(5001)
+            Call subKey(frm, 11)
+            Call subTypeCell(frm.mrsMeisai, 0, "KOSU", "6")
+            Call subKey(frm, 12)
+
+            Assert.Equal("2 行目の 商品コード 又は 部門コードが マスターに在りません。", glstMsg.First)
+            Assert.Equal(1D, fncLive(5001, "JAN = " & C_JAN & " AND KOSU = 3"))
+            Assert.Equal(3D, fncDec("SELECT SIKOSU FROM HACYM WHERE KAISYA = 1 AND DENP = 7001 AND GYO = 1"))
         Finally
             frm.Close()
         End Try
