@@ -197,8 +197,8 @@ Partial Public Class frmH0302NS
             'ファイルを閉じる
             If sr IsNot Nothing Then sr.Close()
 
-            ' Any failure while opening, reading, converting or applying the settings lands here. End then
-            ' stops the whole application at once, without the normal form closing events.
+            ' Any failure while opening, reading, converting or applying the settings lands here.
+            ' End then stops the whole application at once, without the normal form closing events.
             Dim strMSG As String = "運用設定情報の取得エラー" & vbCrLf & "プログラムを終了します"
             MessageBox.Show(strMSG, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End
