@@ -9,7 +9,7 @@ Partial Public Class frmH0301NS
     Private Function fnc実行処理(ByVal enmMode As 処理Mode) As Boolean
         ' Nothing for a Boolean is False, so every early Exit Function reports failure.
         fnc実行処理 = Nothing
-        Dim intRetCode As DialogResult
+        Dim objResult As DialogResult
         Dim strMsg As String = ""
         Dim strYesNo As String = ""
 
@@ -36,8 +36,8 @@ Partial Public Class frmH0301NS
                     strYesNo = "　削除処理　"
             End Select
             strMsg = strYesNo & "を実行してもいよろしいですか？　"
-            intRetCode = MessageBox.Show(strMsg, "確認", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
-            If intRetCode = DialogResult.No Then Exit Function
+            objResult = MessageBox.Show(strMsg, "確認", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+            If objResult = DialogResult.No Then Exit Function
         End If
 
         ' Refresh paints the message at once, because the UI thread stays busy until the write
@@ -534,7 +534,7 @@ Partial Public Class frmH0301NS
     End Sub
     Private Sub txtH_Denp_KeyDown(sender As Object, e As KeyEventArgs) Handles txtH_Denp.KeyDown
         Dim strChkMsg As String = ""
-        Dim intRetCode As Integer = 0
+        Dim intS_DATE As Integer = 0
 
         If e.KeyCode <> Keys.Enter Then Exit Sub
         ' An empty or "0" order number means no order slip, and input skips to the supplier.
@@ -543,7 +543,7 @@ Partial Public Class frmH0301NS
             Exit Sub
         End If
 
-        If fncGet_1発注伝票(intRetCode) = True Then
+        If fncGet_1発注伝票(intS_DATE) = True Then
             sub表示_1伝票(genmMode)
         End If
 
@@ -583,11 +583,11 @@ Partial Public Class frmH0301NS
 
     End Sub
     Private Sub txtSiire_Validated(sender As Object, e As EventArgs) Handles txtSiire.Validated
-        Dim intSIRENM As Integer
+        Dim intSiire As Integer
 
-        intSIRENM = fncCheck_CInt(txtSiire.Text)
+        intSiire = fncCheck_CInt(txtSiire.Text)
         ' An unknown supplier shows "未登録" and clears the total.
-        If fncGetSiireInfo(intSIRENM) = False Then
+        If fncGetSiireInfo(intSiire) = False Then
             lblSiireNM.Text = "未登録"
             lblSOUGAKU.Text = ""
         End If

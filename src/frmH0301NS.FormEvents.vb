@@ -423,10 +423,10 @@ Partial Public Class frmH0301NS
                 End Using
             Case 11 '選択
                 If fnc検索_FrmDENP_GET() = True Then
-                    Dim lngDenp As Integer
+                    Dim intS_DATE As Integer
 
-                    lngDenp = fncCheck_CInt(txtSDate.Text)
-                    If fncGet_1発注伝票(lngDenp) = True Then
+                    intS_DATE = fncCheck_CInt(txtSDate.Text)
+                    If fncGet_1発注伝票(intS_DATE) = True Then
                         Call sub表示_1伝票(genmMode)
                     End If
                 End If
@@ -602,25 +602,25 @@ Partial Public Class frmH0301NS
     ''' </summary>
     Private Sub subTANTO_Get(ByVal blnCheck As Boolean)
         Dim blnSyain As Boolean
-        Dim intWork As Long
+        Dim lngTANTO As Long
         mblnERR_On = True
         If mblnChk_Cancel = False Then
 
-            intWork = CntHP.mcntHP_NAME(8)
+            lngTANTO = CntHP.mcntHP_NAME(8)
             gobjTanto.mintKAISYA = gintIni会社
-            gobjTanto.mlngCD = intWork
+            gobjTanto.mlngCD = lngTANTO
             blnSyain = gobjTanto.fncTANTO_Check
             If blnSyain = True Then
                 If blnCheck = False Then
-                    subTANTO_OK(intWork)
+                    subTANTO_OK(lngTANTO)
                 Else
                     ' A password of 0 means none is needed.
                     If gobjTanto.mintPassWord = 0 Then
-                        subTANTO_OK(intWork)
+                        subTANTO_OK(lngTANTO)
                     Else
                         Call gobjPassWord.ShowDialog()
                         If gobjTanto.mintPassWord = gobjPassWord.mintPassWord Then
-                            subTANTO_OK(intWork)
+                            subTANTO_OK(lngTANTO)
                         Else
                             Dim strMsg As String
                             strMsg = "パスワードが違います。" & mXml画面定義.XmlTANTO & "入力できません"

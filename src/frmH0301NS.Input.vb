@@ -523,11 +523,11 @@ Partial Public Class frmH0301NS
 
     End Sub
     Private Sub mrsMeisai_CellEnter(ByVal sender As Object, ByVal e As CellEventArgs) Handles mrsMeisai.CellEnter
-        Dim comboBox As NumericUpDown = TryCast(mrsMeisai.EditingControl, NumericUpDown)
+        Dim nudNum As NumericUpDown = TryCast(mrsMeisai.EditingControl, NumericUpDown)
 
-        If Not comboBox Is Nothing Then
+        If Not nudNum Is Nothing Then
             ' Selects the whole value so that typing replaces it instead of adding to it.
-            comboBox.Select(0, 100)
+            nudNum.Select(0, 100)
         End If
 
         Dim strCol As String = mrsMeisai.CurrentCell.Name
@@ -545,7 +545,7 @@ Partial Public Class frmH0301NS
         CntFP.cntsubFP_Disp(5)
 
     End Sub
-    Private Sub mrsSITZM_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mrsMeisai.KeyDown
+    Private Sub mrsMeisai_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles mrsMeisai.KeyDown
         If mrsMeisai.CurrentRow Is Nothing Then Exit Sub
         Dim intRow As Integer = CType(mrsMeisai.CurrentRow, Section).Index
         If intRow < 0 Then
@@ -577,7 +577,7 @@ Partial Public Class frmH0301NS
 
     End Sub
     Private Function fncCheckSet_MrsValue(ByVal sender As Object, ByVal e As GrapeCity.Win.MultiRow.CellValidatingEventArgs) As Boolean
-        Dim decTotal As Decimal = 0
+        Dim decKOSU As Decimal = 0
         Dim intRow As Integer = CType(mrsMeisai.CurrentRow, Section).Index
         ' The processing date is passed to the tax conversions below.
         Dim intProcDate As Integer = fncCheck_CInt(txtSDate.Text)
@@ -586,15 +586,15 @@ Partial Public Class frmH0301NS
             Case "TEISEI"
 
                 '訂正数が変更された時は合計欄を更新する
-                decTotal = CDec(e.FormattedValue)
+                decKOSU = CDec(e.FormattedValue)
 
 
                 ' Line amounts are only recomputed when the quantity changes. Each product is
                 ' rounded to 0 decimals with the supplier's cost or selling rounding mode; for
                 ' example, 3 × 123.5 = 370.5 becomes 370 or 371 depending on the mode.
-                If gudtMeisai(intRow + 1).decKOSU <> decTotal Then
+                If gudtMeisai(intRow + 1).decKOSU <> decKOSU Then
                     With gudtMeisai(intRow + 1)
-                        .decKOSU = decTotal
+                        .decKOSU = decKOSU
                         .decDKEIN = fncRound(.decDKINN * .decKOSU, 0, gintRound原価)
                         .decUKEIN = fncRound(.decUKINN * .decKOSU, 0, gintRound売価)
                         .decDKEI = fncRound(.decKOSU * .decDKIN, 0, gintRound原価)

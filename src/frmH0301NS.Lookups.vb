@@ -210,12 +210,12 @@ Partial Public Class frmH0301NS
     ''' <remarks></remarks>
     Private Function fncGetDenpCount(ByVal blnFullKey As Boolean) As Integer
 
-        Dim strKubn As Integer = 1
-        Dim strS_Date As Integer
+        Dim intKubn As Integer = 1
+        Dim intS_Date As Integer
         Dim lngRead_Data As Integer
 
         '条件セット
-        strS_Date = fncCheck_CInt(Me.txtSDate.Text)
+        intS_Date = fncCheck_CInt(Me.txtSDate.Text)
 
         '検索
         gobjSITZ.mintKaisya = gintIni会社
@@ -223,9 +223,9 @@ Partial Public Class frmH0301NS
             .intKAISYA = gintIni会社
             ' When blnFullKey is False, the processing date is sent as 0 instead of the entered
             ' date.
-            .intS_DATE = IIf(blnFullKey = True, strS_Date, 0)
+            .intS_DATE = IIf(blnFullKey = True, intS_Date, 0)
             .intTENPO = fncCheck_CInt(Me.txtTenpo.Text)
-            .intKUBN = strKubn
+            .intKUBN = intKubn
             .intSIIRE = fncCheck_CInt(Me.txtSiire.Text)
             .intDDATE = fncCheck_CInt(Me.txtDDate.Text)
             .intDENP = fncCheck_CInt(Me.txtDenp.Text)
@@ -253,13 +253,13 @@ Partial Public Class frmH0301NS
         Dim intM_Sidenp_OLD As Integer      'M数(前回)
         Dim blnData As Boolean              '初回フラグ
         Dim blnSiDenpFlg As Boolean         'M数NG用フラグ
-        Dim blnFirstFlg As Boolean          '出荷数一致フラグ
+        Dim bln出荷数一致 As Boolean          '出荷数一致フラグ
 
         intM_Sidenp = 0
         intM_Sidenp_OLD = 0
         blnData = False
         blnSiDenpFlg = False
-        blnFirstFlg = True
+        bln出荷数一致 = True
 
         ' Lines are indexed from 1 to intReadMax. With intReadMax = 0 the loop is skipped and 0 is
         ' returned.
@@ -267,7 +267,7 @@ Partial Public Class frmH0301NS
 
             '出荷数判定
             If udtM(intI).decKOSU <> udtM(intI).decSIKOSU Then
-                blnFirstFlg = False
+                bln出荷数一致 = False
             End If
 
             intM_Sidenp = udtM(intI).intSIDENP
@@ -285,7 +285,7 @@ Partial Public Class frmH0301NS
         Next
 
         'データの連番が取れていないもしくは出荷数が全て入力されていない場合「-1」編集
-        If blnSiDenpFlg = True Or blnFirstFlg = False Then
+        If blnSiDenpFlg = True Or bln出荷数一致 = False Then
 
             intM_Sidenp = -1
 

@@ -13,23 +13,23 @@ Partial Public Class frmH0301NS
 #Region "ユーザー定義関数"
 
 #Region "表示_合計項目(clsSITZ.Data_T))"
-    Private Function fnc表示_合計項目(ByVal mudtT As clsSITZ.clsSITZ.Data_T) As Boolean
+    Private Function fnc表示_合計項目(ByVal udtT As clsSITZ.clsSITZ.Data_T) As Boolean
         Dim blnRtn As Boolean = True
         Dim decZsoryo As Decimal
         ' Same formula as subTotal_ALL, applied here to stored receipt totals instead of grid
         ' totals.
-        decZsoryo = mudtT.decTDKEIN + mudtT.decTAXKIN + mudtT.decSORYO - mudtT.decNEBIKI
+        decZsoryo = udtT.decTDKEIN + udtT.decTAXKIN + udtT.decSORYO - udtT.decNEBIKI
         If gbln数量小数桁 Then
-            Me.lblTkosu.Text = Format(mudtT.decTKOSU, "##,###,###,##0.00")
+            Me.lblTkosu.Text = Format(udtT.decTKOSU, "##,###,###,##0.00")
         Else
-            Me.lblTkosu.Text = Format(mudtT.decTKOSU, "##,###,###,##0")
+            Me.lblTkosu.Text = Format(udtT.decTKOSU, "##,###,###,##0")
         End If
-        Me.lblTDkei.Text = Format(mudtT.decTDKEIN, "##,###,###,##0")
-        Me.lblTUkei.Text = Format(mudtT.decTUKEIN, "##,###,###,##0")
+        Me.lblTDkei.Text = Format(udtT.decTDKEIN, "##,###,###,##0")
+        Me.lblTUkei.Text = Format(udtT.decTUKEIN, "##,###,###,##0")
         Me.txtGoukei.Text = Format(decZsoryo, "##,###,###,##0")
-        Me.txtTAX.Text = Format(mudtT.decTAXKIN, "##,###,###,##0")
-        Me.txtNEBIK.Text = Format(mudtT.decNEBIKI, "##,###,###,##0")
-        Me.txtUnsou.Text = Format(mudtT.decSORYO, "##,###,###,##0")
+        Me.txtTAX.Text = Format(udtT.decTAXKIN, "##,###,###,##0")
+        Me.txtNEBIK.Text = Format(udtT.decNEBIKI, "##,###,###,##0")
+        Me.txtUnsou.Text = Format(udtT.decSORYO, "##,###,###,##0")
 
         Return blnRtn
     End Function

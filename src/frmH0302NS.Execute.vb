@@ -15,8 +15,8 @@ Partial Public Class frmH0302NS
     ''' </summary>
     Private Sub subSaveMyXML()
 
-        Dim strWrieFile As String = gstrAPL_PATH & C_FILE_MyXML
-        Dim objStreamWriter As New StreamWriter(strWrieFile, False, System.Text.Encoding.Default)
+        Dim strFileName As String = gstrAPL_PATH & C_FILE_MyXML
+        Dim objStreamWriter As New StreamWriter(strFileName, False, System.Text.Encoding.Default)
         Dim objXmlSerializer As New XmlSerializer(GetType(XmlData))
 
         '現行をXMLにセット

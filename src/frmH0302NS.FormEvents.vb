@@ -683,16 +683,16 @@ Partial Public Class frmH0302NS
             Case 4, 9
 
                 Dim intFLGNO As Integer
-                Dim intFlgYN As Boolean
+                Dim blnMonitor As Boolean
                 Dim strSQL As String
                 Dim strMsg1 As String
 
 
                 ' Slip type numbers start at 1.
                 intFLGNO = cboKUBUN.SelectedIndex + 1
-                intFlgYN = False
+                blnMonitor = False
 
-                If e = 4 Then intFlgYN = True
+                If e = 4 Then blnMonitor = True
 
                 ' Slip types past the fourth skip six flag numbers. For example, SelectedIndex 4
                 ' gives 5 and then 11, and SelectedIndex 5 gives 12. With no selection (-1) the
@@ -705,7 +705,7 @@ Partial Public Class frmH0302NS
                 '　初期化モードは画面のDATA
                 If genmMode = 処理Mode.新規 Then
 
-                    strSQL = fncMakePrintSQL(fncCheck_CInt(txtTenpo.Text), intFlgYN)
+                    strSQL = fncMakePrintSQL(fncCheck_CInt(txtTenpo.Text), blnMonitor)
 
                 Else
 
@@ -718,7 +718,7 @@ Partial Public Class frmH0302NS
 
                     End If
 
-                    strSQL = fncMakeNowSQL(intFlgYN)
+                    strSQL = fncMakeNowSQL(blnMonitor)
 
                 End If
 
@@ -726,7 +726,7 @@ Partial Public Class frmH0302NS
 
                 ' The print flag is updated only after a successful print started from new mode.
                 ' Printing a displayed slip in change or delete mode leaves the flags untouched.
-                If fncPrint(Me.CntFP, strSQL, intFLGNO, intFlgYN) = True And genmMode = 処理Mode.新規 Then
+                If fncPrint(Me.CntFP, strSQL, intFLGNO, blnMonitor) = True And genmMode = 処理Mode.新規 Then
                     Call fncUpdatePrintFlg(Me.CntFP)
                 End If
 

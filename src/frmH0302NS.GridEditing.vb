@@ -11,7 +11,7 @@ Partial Public Class frmH0302NS
 	''' <returns>伝票番号（複数の場合は「 他」付き）、無しの場合は空文字</returns>
 	Private Function GetHacyuData() As String
 
-		Dim Reccnt As Boolean = False
+		Dim blnRtn As Boolean = False
 		Dim DenpText As String = ""
 
 		Dim Denp As Integer = 0
@@ -34,11 +34,11 @@ Partial Public Class frmH0302NS
 					.mudtKey.intDENP = gudtMeisai(i).intHDenp
 				End With
 
-				Reccnt = gobjHACY.FncHACYU_DATA_Get(gudtMeisai(i).intHGyo)
+				blnRtn = gobjHACY.FncHACYU_DATA_Get(gudtMeisai(i).intHGyo)
 
 				' A slot is filled only when exactly one detail row was read. Otherwise it keeps
 				' its default value and does not count toward the returned number.
-				If Reccnt = True And gobjHACY.mintM_Raed_Max = 1 Then
+				If blnRtn = True And gobjHACY.mintM_Raed_Max = 1 Then
 					gudtHACY_Key(i) = gobjHACY.mudtKey
 					gudtHACY_M(i) = gobjHACY.mudtM(1)
 

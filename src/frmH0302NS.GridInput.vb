@@ -156,11 +156,11 @@ Partial Public Class frmH0302NS
     ''' as is.
     ''' </summary>
     Private Sub mrsMeisai_CellValidating(ByVal sender As Object, ByVal e As GrapeCity.Win.MultiRow.CellValidatingEventArgs) Handles mrsMeisai.CellValidating
-        Dim cntMRow As Integer
+        Dim intMRow As Integer
         Dim intRtn As Integer
 
 
-        cntMRow = mrsMeisai.CurrentRow.Index    'カーソルのある行
+        intMRow = mrsMeisai.CurrentRow.Index    'カーソルのある行
         intRtn = 0
         If mblnFlagMT1210 = False Then
             intRtn = fncCheckSet_MrsValue(sender, e)
@@ -172,7 +172,7 @@ Partial Public Class frmH0302NS
                 ' what subDisp_MeisaiArray sees.
                 mrsMeisai.EndEdit()
                 'データをセット
-                Call subDisp_MeisaiArray(cntMRow)
+                Call subDisp_MeisaiArray(intMRow)
                 Call subTotal_Mrs(True)
             Case 1  'txtGOUKEIへフォーカスを移す
                 txtGoukei.Focus()
@@ -188,7 +188,7 @@ Partial Public Class frmH0302NS
             ' column is validated.
             mlngLostJan = CLng(e.FormattedValue)
         Else
-            mlngLostJan = CLng(mrsMeisai.Item(cntMRow, "JAN").Value)
+            mlngLostJan = CLng(mrsMeisai.Item(intMRow, "JAN").Value)
         End If
     End Sub
 

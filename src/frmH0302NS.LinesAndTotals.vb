@@ -347,23 +347,23 @@ Partial Public Class frmH0302NS
 		lblTDkei.Refresh()
 	End Sub
 
-	Private Sub sub表示_合計項目(ByVal mudtT As clsSITZ.ClsSITZ.Data_T)
+	Private Sub sub表示_合計項目(ByVal udtT As clsSITZ.ClsSITZ.Data_T)
 		Dim decJNK As Decimal
 
 		' This is the same cost + tax + freight - discount total as in subTotal_ALL.
-		decJNK = mudtT.decTDKEIN + mudtT.decTAXKIN + mudtT.decSORYO - mudtT.decNEBIKI
+		decJNK = udtT.decTDKEIN + udtT.decTAXKIN + udtT.decSORYO - udtT.decNEBIKI
 		If gbln数量小数桁 = True Then
-			lblTkosu.Text = Format(mudtT.decTKOSU, "##,###,###,##0.00")
+			lblTkosu.Text = Format(udtT.decTKOSU, "##,###,###,##0.00")
 		Else
-			lblTkosu.Text = Format(mudtT.decTKOSU, "##,###,###,##0")
+			lblTkosu.Text = Format(udtT.decTKOSU, "##,###,###,##0")
 		End If
 
-		lblTDkei.Text = Format(mudtT.decTDKEIN, "##,###,###,##0")
-		lblTUkei.Text = Format(mudtT.decTUKEIN, "##,###,###,##0")
+		lblTDkei.Text = Format(udtT.decTDKEIN, "##,###,###,##0")
+		lblTUkei.Text = Format(udtT.decTUKEIN, "##,###,###,##0")
 		txtGoukei.Text = Format(decJNK, "##,###,###,##0")
-		txtTAX.Text = Format(mudtT.decTAXKIN, "##,###,###,##0")
-		txtNEBIK.Text = Format(mudtT.decNEBIKI, "##,###,###,##0")
-		txtUnsou.Text = Format(mudtT.decSORYO, "##,###,###,##0")
+		txtTAX.Text = Format(udtT.decTAXKIN, "##,###,###,##0")
+		txtNEBIK.Text = Format(udtT.decNEBIKI, "##,###,###,##0")
+		txtUnsou.Text = Format(udtT.decSORYO, "##,###,###,##0")
 
 	End Sub
 

@@ -433,65 +433,65 @@ Partial Public Class frmH0302NS
             Exit Sub
         End If
 
-        Dim DtpTemp3 As Template_F0302
+        Dim objTemplate As Template_F0302
         ' The edited template is assigned back to mrsMeisai at the end of this handler.
-        DtpTemp3 = CType(mrsMeisai.Template, Template_F0302)
+        objTemplate = CType(mrsMeisai.Template, Template_F0302)
 
         ' Index 2 makes the cost side the discount: the yellow headings mark it and only DKIN is
         ' selectable. Index 3 does the same for the sale side with UKIN.
         If Me.cboKUBUN.SelectedIndex = 2 Then
-            DtpTemp3.ColumnHeader_DKIN.Value = "原単価 値引額"
-            DtpTemp3.ColumnHeader_DKEI.Value = "原価 値引額"
-            DtpTemp3.ColumnHeader_UKIN.Value = "売単価"
-            DtpTemp3.ColumnHeader_UKEI.Value = "売価金額"
-            DtpTemp3.ColumnHeader_DKIN.Style.ForeColor = Color.Yellow
-            DtpTemp3.ColumnHeader_DKEI.Style.ForeColor = Color.Yellow
-            DtpTemp3.ColumnHeader_UKIN.Style.ForeColor = Color.White
-            DtpTemp3.ColumnHeader_UKEI.Style.ForeColor = Color.White
+            objTemplate.ColumnHeader_DKIN.Value = "原単価 値引額"
+            objTemplate.ColumnHeader_DKEI.Value = "原価 値引額"
+            objTemplate.ColumnHeader_UKIN.Value = "売単価"
+            objTemplate.ColumnHeader_UKEI.Value = "売価金額"
+            objTemplate.ColumnHeader_DKIN.Style.ForeColor = Color.Yellow
+            objTemplate.ColumnHeader_DKEI.Style.ForeColor = Color.Yellow
+            objTemplate.ColumnHeader_UKIN.Style.ForeColor = Color.White
+            objTemplate.ColumnHeader_UKEI.Style.ForeColor = Color.White
             '値引きの場合の原単価函数値引モード時真
-            DtpTemp3.DKIN.Selectable = True
-            DtpTemp3.UKIN.Selectable = False
+            objTemplate.DKIN.Selectable = True
+            objTemplate.UKIN.Selectable = False
             lblDKEI.Text = "原価 値引計"
             lblUKEI.Text = "売価計"
 
         ElseIf Me.cboKUBUN.SelectedIndex = 3 Then
-            DtpTemp3.ColumnHeader_DKIN.Value = "原単価"
-            DtpTemp3.ColumnHeader_DKEI.Value = "原価金額"
-            DtpTemp3.ColumnHeader_UKIN.Value = "売単価 値引額"
-            DtpTemp3.ColumnHeader_UKEI.Value = "売価 値引額"
-            DtpTemp3.ColumnHeader_DKIN.Style.ForeColor = Color.White
-            DtpTemp3.ColumnHeader_DKEI.Style.ForeColor = Color.White
-            DtpTemp3.ColumnHeader_UKIN.Style.ForeColor = Color.Yellow
-            DtpTemp3.ColumnHeader_UKEI.Style.ForeColor = Color.Yellow
+            objTemplate.ColumnHeader_DKIN.Value = "原単価"
+            objTemplate.ColumnHeader_DKEI.Value = "原価金額"
+            objTemplate.ColumnHeader_UKIN.Value = "売単価 値引額"
+            objTemplate.ColumnHeader_UKEI.Value = "売価 値引額"
+            objTemplate.ColumnHeader_DKIN.Style.ForeColor = Color.White
+            objTemplate.ColumnHeader_DKEI.Style.ForeColor = Color.White
+            objTemplate.ColumnHeader_UKIN.Style.ForeColor = Color.Yellow
+            objTemplate.ColumnHeader_UKEI.Style.ForeColor = Color.Yellow
             '頭引きの場合の売単価は函数値引モード時真
-            DtpTemp3.DKIN.Selectable = False
-            DtpTemp3.UKIN.Selectable = True
+            objTemplate.DKIN.Selectable = False
+            objTemplate.UKIN.Selectable = True
             lblDKEI.Text = "原価計"
             lblUKEI.Text = "売価 値引計"
         Else
-            DtpTemp3.ColumnHeader_DKIN.Value = "原単価"
-            DtpTemp3.ColumnHeader_DKEI.Value = "原価金額"
-            DtpTemp3.ColumnHeader_UKIN.Value = "売単価"
-            DtpTemp3.ColumnHeader_UKEI.Value = "売価金額"
-            DtpTemp3.ColumnHeader_DKIN.Style.ForeColor = Color.White
-            DtpTemp3.ColumnHeader_DKEI.Style.ForeColor = Color.White
-            DtpTemp3.ColumnHeader_UKIN.Style.ForeColor = Color.White
-            DtpTemp3.ColumnHeader_UKEI.Style.ForeColor = Color.White
-            DtpTemp3.DKIN.Selectable = True
-            DtpTemp3.UKIN.Selectable = True
+            objTemplate.ColumnHeader_DKIN.Value = "原単価"
+            objTemplate.ColumnHeader_DKEI.Value = "原価金額"
+            objTemplate.ColumnHeader_UKIN.Value = "売単価"
+            objTemplate.ColumnHeader_UKEI.Value = "売価金額"
+            objTemplate.ColumnHeader_DKIN.Style.ForeColor = Color.White
+            objTemplate.ColumnHeader_DKEI.Style.ForeColor = Color.White
+            objTemplate.ColumnHeader_UKIN.Style.ForeColor = Color.White
+            objTemplate.ColumnHeader_UKEI.Style.ForeColor = Color.White
+            objTemplate.DKIN.Selectable = True
+            objTemplate.UKIN.Selectable = True
             lblDKEI.Text = "原価計"
             lblUKEI.Text = "売価計"
         End If
 
         'UPD 2015/04/22 START -------------------------------------------------
-        With DtpTemp3
+        With objTemplate
             .ColumnHeader_JAN.Value = mXml画面定義.XmlSYOHN & "コード*"
             .ColumnHeader_JAN_NM.Value = mXml画面定義.XmlSYOHN & "名称"
             .ColumnHeader_BUMON.Value = mXml画面定義.XmlBUMON & "*"
             .ColumnHeader_BUMON_NM.Value = mXml画面定義.XmlBUMON & "名称"
         End With
         'UPD 2015/04/22 END   -------------------------------------------------
-        mrsMeisai.Template = DtpTemp3
+        mrsMeisai.Template = objTemplate
 
     End Sub
 

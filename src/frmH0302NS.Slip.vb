@@ -34,7 +34,7 @@ Partial Public Class frmH0302NS
         Dim i3 As Integer
         Dim intTab As Integer
         Dim intT As Integer
-        Dim intTEMP As Integer
+        Dim intTenpo As Integer
         Dim intErr As Integer
         Dim udtMeisai_B As List(Of Data_M)
 
@@ -51,7 +51,7 @@ Partial Public Class frmH0302NS
 
         intT = cboKUBUN.SelectedIndex + 1
 
-        intTEMP = fncCheck_CInt(txtTenpo.Text)
+        intTenpo = fncCheck_CInt(txtTenpo.Text)
 
         Call subTotal_Mrs(True)
 
@@ -127,7 +127,7 @@ Partial Public Class frmH0302NS
                             If gudtMeisai(i2).intchkDelete = 0 Then  '### 010 end
                                 Dim dkn As Syohn
 
-                                dkn.intTENPO = intTEMP
+                                dkn.intTENPO = intTenpo
                                 dkn.lngJAN = gudtMeisai(i2).lngJAN
                                 dkn.intDateS = fncCheck_CInt(lbl原価DateStart.Text)
                                 dkn.intDateE = fncCheck_CInt(lbl原価DateEnd.Text)
@@ -148,7 +148,7 @@ Partial Public Class frmH0302NS
                     If gudtMeisai(i2).decKOSU <> 0 Then
                         If gudtMeisai(i2).intERR = 0 Then
 
-                            intErr = fncAdd仕入バラ(gudtMeisai(i2), udtMeisai_B, intTEMP, intT)
+                            intErr = fncAdd仕入バラ(gudtMeisai(i2), udtMeisai_B, intTenpo, intT)
                             ' A negative result ends the loop at once. Later rows then skip the
                             ' zeroing and the KKEI copy below, and that value is returned.
                             If intErr < 0 Then Exit For
@@ -212,9 +212,9 @@ Partial Public Class frmH0302NS
         Dim blnFlag As Boolean
         Dim i2 As Integer
         Dim i3 As Integer
-        Dim lngtemp As Integer
+        Dim intTenpo As Integer
 
-        lngtemp = fncCheck_CInt(txtTenpo.Text)
+        intTenpo = fncCheck_CInt(txtTenpo.Text)
 
 
         ' Each lookup reuses slot 0 of these buffers, so their earlier contents are discarded.
@@ -230,7 +230,7 @@ Partial Public Class frmH0302NS
                     'Jan更新チェック
                     If 0 < .lngJAN Then
                         gobjSYOHN.mudtSYOHN(0).mintKAISYA = gintIni会社
-                        gobjSYOHN.mudtSYOHN(0).mintTENPO = lngtemp
+                        gobjSYOHN.mudtSYOHN(0).mintTENPO = intTenpo
                         gobjSYOHN.mudtSYOHN(0).mlngCD = .lngJAN
                         blnFlag = gobjSYOHN.fnc商品_get()
                         If blnFlag Then
@@ -328,11 +328,11 @@ Partial Public Class frmH0302NS
         ' row is changed.
         Dim blnFlag As Boolean
         Dim i3 As Integer
-        Dim lngTemp As Integer
+        Dim intTenpo As Integer
 
         Check_JanBumon = 0
 
-        lngTemp = fncCheck_CInt(txtTenpo.Text)
+        intTenpo = fncCheck_CInt(txtTenpo.Text)
 
         ReDim gobjSYOHN.mudtSYOHN(0)
         ReDim gobjBumon.mudtBUMON(0)
@@ -344,7 +344,7 @@ Partial Public Class frmH0302NS
                     'Jan更新チェック
                     If 0 < .lngJAN Then
                         gobjSYOHN.mudtSYOHN(0).mintKAISYA = gintIni会社
-                        gobjSYOHN.mudtSYOHN(0).mintTENPO = lngTemp
+                        gobjSYOHN.mudtSYOHN(0).mintTENPO = intTenpo
                         gobjSYOHN.mudtSYOHN(0).mlngCD = .lngJAN
                         blnFlag = gobjSYOHN.fnc商品_get()
                         If blnFlag Then
@@ -619,11 +619,11 @@ Partial Public Class frmH0302NS
     '   備考  :
     '========================================================================================
     Private Function fnc検索_FrmDENP_GET() As Boolean
-        Dim intFlg As Boolean
+        Dim blnRtn As Boolean
 
         fnc検索_FrmDENP_GET = False
 
-        intFlg = False
+        blnRtn = False
 
         Dim strTemp As String
         Dim intTemp As Integer
@@ -691,11 +691,11 @@ Partial Public Class frmH0302NS
             End With
             '20080908 add Mate検索 end ####################################
 
-            intFlg = True
+            blnRtn = True
 
         End If
 
-        fnc検索_FrmDENP_GET = intFlg
+        fnc検索_FrmDENP_GET = blnRtn
 
     End Function
 

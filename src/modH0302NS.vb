@@ -18,7 +18,7 @@ Friend Module modH0302NS
     Public gintIni端末 As Integer
     Public gstrIni端末名称 As String                                        '##0043
     Public glngIni担当者 As Long
-    Public gintInt複数起動 As Integer
+    Public gintIni複数起動 As Integer
     Public gstrIniオラクル As String
     Public gstrIniCSV_READ_PATH As String                                   '##0051
     Public gstrIniCSV_READ_PATHLast As String                               '##0051
@@ -291,7 +291,7 @@ Friend Module modH0302NS
         gintIni端末 = gobjCommDB.Xml初期設定.Xml端末
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称                    '##0043
         glngIni担当者 = gobjCommDB.Xml初期設定.Xml担当者
-        gintInt複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
+        gintIni複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
 
         gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル
 
@@ -1469,10 +1469,10 @@ Friend Module modH0302NS
         strSQL.AppendLine("   and CD  = " & lngJan.ToString)
 
         Try
-            Using cmdSYSTM As Oracle.DataAccess.Client.OracleCommand = gobjCommDB.mcnnMate.CreateCommand
+            Using cmdSYOHN As Oracle.DataAccess.Client.OracleCommand = gobjCommDB.mcnnMate.CreateCommand
                 ' コマンドを実行して商品情報を取得する
-                cmdSYSTM.CommandText = strSQL.ToString
-                Using DR As Oracle.DataAccess.Client.OracleDataReader = cmdSYSTM.ExecuteReader()
+                cmdSYOHN.CommandText = strSQL.ToString
+                Using DR As Oracle.DataAccess.Client.OracleDataReader = cmdSYOHN.ExecuteReader()
                     If DR.Read Then
                         ' NVL in the query means DR(0) is never DBNull.
                         decKakeritu = DR(0)

@@ -188,14 +188,14 @@ Namespace NnsTextBox
 #End Region
 
         '--- 数値入力か（Ascii/NUMERIC）
-        Private ReadOnly Property fncIsNumeric() As Boolean
+        Private ReadOnly Property blnIsNumeric() As Boolean
             Get
                 Return menmMode = USE_MODE.NUMERIC
             End Get
         End Property
 
         '--- 日付入力か（DateType/DATE_TYPE）
-        Private ReadOnly Property fncIsDate() As Boolean
+        Private ReadOnly Property blnIsDate() As Boolean
             Get
                 Return menmMode = USE_MODE.DATE_TYPE
             End Get
@@ -213,15 +213,15 @@ Namespace NnsTextBox
                 Exit Sub
             End If
 
-            If fncIsNumeric OrElse fncIsDate Then
+            If blnIsNumeric OrElse blnIsDate Then
                 Select Case e.KeyChar
                     Case "0"c To "9"c
                     Case "-"c
-                        If Not (fncIsNumeric AndAlso mblnMinus) Then e.Handled = True
+                        If Not (blnIsNumeric AndAlso mblnMinus) Then e.Handled = True
                     Case "."c
-                        If Not (fncIsNumeric AndAlso mintDecimal > 0) Then e.Handled = True
+                        If Not (blnIsNumeric AndAlso mintDecimal > 0) Then e.Handled = True
                     Case "/"c
-                        If Not fncIsDate Then e.Handled = True
+                        If Not blnIsDate Then e.Handled = True
                     Case Else
                         e.Handled = True
                 End Select
@@ -291,7 +291,7 @@ Namespace NnsTextBox
                 If strText = "" Then Return True
             End If
 
-            If fncIsNumeric Then
+            If blnIsNumeric Then
                 Dim decVal As Decimal
                 If Not Decimal.TryParse(strText.Replace(",", ""), NumberStyles.Number, CultureInfo.InvariantCulture, decVal) Then Return False
                 If decVal < mdecMinValue OrElse decVal > mdecMaxValue Then Return False
@@ -301,7 +301,7 @@ Namespace NnsTextBox
                 End If
                 Return True
 
-            ElseIf fncIsDate Then
+            ElseIf blnIsDate Then
                 Dim dtmVal As DateTime
                 Dim strNum As String = strText.Replace("/", "")
                 If strText.Contains("/") Then

@@ -404,16 +404,16 @@ Namespace GrapeCity.Win.MultiRow
         End Sub
 
         ' SelectionActions とキー操作の移動先
-        Friend Sub subMove(enmMove As clsMove.enmMove, blnClick As Boolean)
+        Friend Sub subMove(enmKind As clsMove.enmMove, blnClick As Boolean)
             Dim intRow As Integer = -1
             Dim intCol As Integer = -1
             Dim intR As Integer
             Dim intC As Integer
 
             If mlstRows.Count = 0 OrElse MyBase.Columns.Count = 0 Then Exit Sub
-            If mintRow < 0 AndAlso enmMove <> clsMove.enmMove.LastRow Then enmMove = clsMove.enmMove.FirstCell
+            If mintRow < 0 AndAlso enmKind <> clsMove.enmMove.LastRow Then enmKind = clsMove.enmMove.FirstCell
 
-            Select Case enmMove
+            Select Case enmKind
                 Case clsMove.enmMove.FirstCell
                     Call subFindForward(0, -1, intRow, intCol)
                 Case clsMove.enmMove.NextCell
@@ -456,7 +456,7 @@ Namespace GrapeCity.Win.MultiRow
                     Next
             End Select
             If intRow < 0 OrElse intCol < 0 Then Exit Sub
-            Call fncMoveTo(intRow, intCol, blnClick, enmMove = clsMove.enmMove.NextCell)
+            Call fncMoveTo(intRow, intCol, blnClick, enmKind = clsMove.enmMove.NextCell)
         End Sub
 
         ' (intRow, intCol) の次の選択可能セル (行を折り返す)
