@@ -471,7 +471,7 @@ Partial Public Class frmH0301NS
             .intTabStop = CInt(strData(4))
             .intFocus = CInt(strData(5))
             .strNewSet = strData(6).Trim
-            .strMemo1 = strData(7).Trim.TrimEnd
+            .strMemo1 = strData(7).Trim
             .strMemo2 = strData(8).TrimEnd
         End With
     End Sub
@@ -533,7 +533,6 @@ Partial Public Class frmH0301NS
         If e.KeyCode = Keys.Enter Then SelectNextControl(ActiveControl, True, True, True, True)
     End Sub
     Private Sub txtH_Denp_KeyDown(sender As Object, e As KeyEventArgs) Handles txtH_Denp.KeyDown
-        Dim strChkMsg As String = ""
         Dim intS_DATE As Integer = 0
 
         If e.KeyCode <> Keys.Enter Then Exit Sub

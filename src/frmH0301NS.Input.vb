@@ -626,7 +626,7 @@ Partial Public Class frmH0301NS
                         End If
                     End If
                     With gudtMeisai(intRow + 1)
-                        .decDKINN = CDec(e.FormattedValue)
+                        .decDKINN = decDKIN
 
                         ' The entered cost is read as tax-excluded for 外税 and tax-included for 内税,
                         ' and the other price is derived from it. For 非課税 both prices are equal.

@@ -212,7 +212,6 @@ Partial Public Class frmH0301NS
 
         Dim intKubn As Integer = 1
         Dim intS_Date As Integer
-        Dim lngRead_Data As Integer
 
         '条件セット
         intS_Date = fncCheck_CInt(Me.txtSDate.Text)
@@ -231,10 +230,8 @@ Partial Public Class frmH0301NS
             .intDENP = fncCheck_CInt(Me.txtDenp.Text)
         End With
 
-        '今日の最大伝票Noを取得
-        lngRead_Data = gobjSITZ.FncSITZ_Check_SEQ()
-
-        Return lngRead_Data
+        '同じキーの伝票数を取得
+        Return gobjSITZ.FncSITZ_Check_SEQ()
 
     End Function
 

@@ -388,10 +388,10 @@ Partial Public Class frmH0302NS
                 If .txtDDate.Enabled = False Then .txtDDate.Enabled = True
 
                 '4/23 背景色を統一
-                .lblTenpoNM.BackColor = System.Drawing.Color.FromArgb(CType(&HC0, Byte), CType(&HFF, Byte), CType(&HFF, Byte))
-                .lblSiireNM.BackColor = System.Drawing.Color.FromArgb(CType(&HC0, Byte), CType(&HFF, Byte), CType(&HFF, Byte))
-                .lblTyouaiNM.BackColor = System.Drawing.Color.FromArgb(CType(&HC0, Byte), CType(&HFF, Byte), CType(&HFF, Byte))
-                .lblTantoNM.BackColor = System.Drawing.Color.FromArgb(CType(&HC0, Byte), CType(&HFF, Byte), CType(&HFF, Byte))
+                .lblTenpoNM.BackColor = System.Drawing.Color.FromArgb(&HC0, &HFF, &HFF)
+                .lblSiireNM.BackColor = System.Drawing.Color.FromArgb(&HC0, &HFF, &HFF)
+                .lblTyouaiNM.BackColor = System.Drawing.Color.FromArgb(&HC0, &HFF, &HFF)
+                .lblTantoNM.BackColor = System.Drawing.Color.FromArgb(&HC0, &HFF, &HFF)
 
             End With
 
@@ -565,7 +565,6 @@ Partial Public Class frmH0302NS
 
         Dim strMsg As String
         Dim yn As DialogResult
-        Dim dtlngjan As Long = 0
 
 
         Select Case e

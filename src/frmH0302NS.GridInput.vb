@@ -350,11 +350,11 @@ Partial Public Class frmH0302NS
                         Exit Function
                     End If
                     ' Department 0 never matches here, so it always goes through fncSet_CellBUMON.
-                    If gudtMeisai(intMRow + 1).intBUMON = CInt(e.FormattedValue) AndAlso CInt(e.FormattedValue) <> 0 AndAlso gudtMeisai(intMRow + 1).intERR = 0 Then
+                    If gudtMeisai(intMRow + 1).intBUMON = intBUMON AndAlso intBUMON <> 0 AndAlso gudtMeisai(intMRow + 1).intERR = 0 Then
                         fncCheckSet_MrsValue = 0
                         Exit Function
                     End If
-                    If fncSet_CellBUMON(intMRow, CInt(e.FormattedValue)) = False Then
+                    If fncSet_CellBUMON(intMRow, intBUMON) = False Then
                         fncCheckSet_MrsValue = -1
                         Exit Function
                     End If

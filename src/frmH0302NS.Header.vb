@@ -25,8 +25,6 @@ Partial Public Class frmH0302NS
     'ヘッダーの仕入先をセット
     Private Function fncGetSiireInfo(ByVal intSiire As Integer) As Boolean
         Dim blnResult As Boolean = False
-        Dim strFileName As String = ""
-        Dim strTestPrint As String = ""
 
         ' A one-element array holding company and code is the key for fnc仕入先_get, which fills the
         ' same element.
@@ -58,7 +56,7 @@ Partial Public Class frmH0302NS
 
             '帳合先
             txtTyouai.Text = gobjSiire.mudtSIIRE(0).mintCYOUAI.ToString
-            lblTyouaiNM.Text = fncGetNM_MyTable(gdtbTYOUAI, CType(gobjSiire.mudtSIIRE(0).mintCYOUAI, Object))
+            lblTyouaiNM.Text = fncGetNM_MyTable(gdtbTYOUAI, gobjSiire.mudtSIIRE(0).mintCYOUAI)
             ' Called directly to rerun the 帳合先 check after its code is set here; e is Nothing.
             txtTyouai_Validated(txtTyouai, Nothing)
 
@@ -164,10 +162,10 @@ Partial Public Class frmH0302NS
                         ' When gintIni処理店舗 is 99999, the store comes from gintIni店舗 instead.
                         If gintIni処理店舗 <> 99999 Then
                             mctrlKey(intLPCnt).Text = gintIni処理店舗.ToString
-                            lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, CType(gintIni処理店舗, Object))
+                            lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni処理店舗)
                         Else
                             mctrlKey(intLPCnt).Text = gintIni店舗.ToString
-                            lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, CType(gintIni店舗, Object))
+                            lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni店舗)
                         End If
                     Case 7 '空白で初期化
                         mctrlKey(intLPCnt).Text = gudt項目Data0302(intLPCnt).strNewSet
@@ -175,7 +173,7 @@ Partial Public Class frmH0302NS
                         lblSOUGAKU.Text = ""
                     Case 8
                         mctrlKey(intLPCnt).Text = glngIni担当者.ToString
-                        lblTantoNM.Text = fncGetNM_MyTable(gdtbTANTO, CType(glngIni担当者, Object))
+                        lblTantoNM.Text = fncGetNM_MyTable(gdtbTANTO, glngIni担当者)
                     Case 10
                         mctrlKey(intLPCnt).Text = gudt項目Data0302(intLPCnt).strNewSet
                         ' A hidden 帳合先 is forced to "0", which the checks on confirm treat as no
@@ -378,7 +376,7 @@ Partial Public Class frmH0302NS
             If -1 < lng店 Then
                 txtTenpo.Text = lng店.ToString
             Else
-                lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, CType(fncCheck_CInt(txtTenpo.Text), Object))
+                lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, fncCheck_CInt(txtTenpo.Text))
             End If
         End If
 
@@ -399,7 +397,7 @@ Partial Public Class frmH0302NS
                 txtTenpo.Text = lng店.ToString
                 txtSiire.Focus()
             Else
-                lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, CType(fncCheck_CInt(txtTenpo.Text), Object))
+                lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, fncCheck_CInt(txtTenpo.Text))
                 txtTenpo.Focus()
             End If
 
@@ -465,7 +463,7 @@ Partial Public Class frmH0302NS
             If -1 < lng担当者 Then
                 txtTanto.Text = lng担当者.ToString
             Else
-                lblTantoNM.Text = fncGetNM_MyTable(gdtbTANTO, CType(fncCheck_CInt(txtTanto.Text), Object))
+                lblTantoNM.Text = fncGetNM_MyTable(gdtbTANTO, fncCheck_CInt(txtTanto.Text))
             End If
 
             lblTantoNM.Refresh()
@@ -486,7 +484,7 @@ Partial Public Class frmH0302NS
                 txtTanto.Text = lng担当者.ToString
                 txtBiko.Focus()
             Else
-                lblTantoNM.Text = fncGetNM_MyTable(gdtbTANTO, CType(fncCheck_CInt(txtTanto.Text), Object))
+                lblTantoNM.Text = fncGetNM_MyTable(gdtbTANTO, fncCheck_CInt(txtTanto.Text))
                 txtTanto.Focus()
             End If
             lblTantoNM.Refresh()

@@ -369,7 +369,7 @@ Partial Public Class frmH0302NS
 
 #Region "合計計算"
 	Private Sub subTotal_Mrs(Optional ByVal blnDsp As Boolean = True)
-		Dim lngTKOSU, lngTDEN, lngUDEN As Decimal
+		Dim lngTKOSU As Decimal
 		Dim lngTDKEI, lngTDKEIS, lngTDKEIN As Decimal
 		Dim lngTUKEI, lngTUKEIS, lngTUKEIN As Decimal
 		Dim lngTAXKIN, lngTKKEIN As Decimal
@@ -455,11 +455,11 @@ Partial Public Class frmH0302NS
 		gudtGoukei.decTUKEIS = lngTUKEIS
 		gudtGoukei.decTUKEIN = lngTUKEIN
 		' A blank box counts as 0; subTotal_ALL fills blanks with "0" afterwards.
-		gudtGoukei.decNEBIKI = CDec(fncCheck_CLng(txtNEBIK.Text))
-		gudtGoukei.decSORYO = CDec(fncCheck_CLng(txtUnsou.Text))
+		gudtGoukei.decNEBIKI = fncCheck_CLng(txtNEBIK.Text)
+		gudtGoukei.decSORYO = fncCheck_CLng(txtUnsou.Text)
 		' Tax comes from the text box rather than lngTAXKIN, so a hand-edited tax wins over the
 		' calculated one.
-		gudtGoukei.decTAXKIN = CDec(fncCheck_CLng(txtTAX.Text))
+		gudtGoukei.decTAXKIN = fncCheck_CLng(txtTAX.Text)
 
 		gudtGoukei.decTKKEI = gudtGoukei.decTDKEI
 		gudtGoukei.decTKKEIS = gudtGoukei.decTDKEIS

@@ -160,7 +160,7 @@ Partial Public Class frmH0302NS
         With mrsMeisai
             ' Both gradient colors are the same, so alternate rows show a solid light cyan. The
             ' same color (192, 255, 255) is restored on lblTyouaiNM.
-            .AlternatingRowsDefaultCellStyle.GradientColors = New Color() {Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer)), Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))}
+            .AlternatingRowsDefaultCellStyle.GradientColors = New Color() {Color.FromArgb(192, 255, 255), Color.FromArgb(192, 255, 255)}
             .AlternatingRowsDefaultCellStyle.GradientDirection = GrapeCity.Win.MultiRow.GradientDirection.Center
             .AlternatingRowsDefaultCellStyle.GradientStyle = GrapeCity.Win.MultiRow.GradientStyle.Vertical
             ' Enter moves to the next cell instead of the default grid action.
@@ -281,7 +281,7 @@ Partial Public Class frmH0302NS
             .intTabStop = CInt(strData(4))
             .intFocus = CInt(strData(5))
             .strNewSet = strData(6).Trim
-            .strMemo1 = strData(7).Trim.TrimEnd
+            .strMemo1 = strData(7).Trim
             .strMemo2 = strData(8).TrimEnd
 
         End With
@@ -662,7 +662,7 @@ Partial Public Class frmH0302NS
             End If
             'Add 2011/02/02 End
 
-            Me.lblTyouaiNM.BackColor = Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
+            Me.lblTyouaiNM.BackColor = Color.FromArgb(192, 255, 255)
         End If
 
     End Sub

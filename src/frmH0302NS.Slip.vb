@@ -32,7 +32,6 @@ Partial Public Class frmH0302NS
         ' it failed.
         Dim i2 As Integer
         Dim i3 As Integer
-        Dim intTab As Integer
         Dim intT As Integer
         Dim intTenpo As Integer
         Dim intErr As Integer
@@ -492,13 +491,10 @@ Partial Public Class frmH0302NS
     '   備考  :
     '========================================================================================
     Private Sub sub表示_1仕入伝票()
-        Dim strWork As String
         Dim strTemp As String
 
         Dim curTKOSU As Decimal    '## 事前現在数入力時 2012/01/06
         Dim i As Integer
-        Dim i3 As Integer
-        Dim intB As Integer
 
         strTemp = ""
 
@@ -625,9 +621,7 @@ Partial Public Class frmH0302NS
 
         blnRtn = False
 
-        Dim strTemp As String
         Dim intTemp As Integer
-        Dim lngTemp As Long
 
 
         '----
@@ -808,8 +802,6 @@ Partial Public Class frmH0302NS
     '   備考  :
     '========================================================================================
     Private Function fncGetDenpCount(ByVal blnFullKey As Boolean) As Integer
-        Dim strWork As String
-        Dim intCount As Integer
         Dim intTemp As Integer
         Dim lngS_DATE As Integer
         Dim lngDDATE As Integer

@@ -784,11 +784,8 @@ Friend Module modH0302NS
         Dim blnRet As Boolean
         Dim intIndex As Integer
         Dim intMaxCnt As Integer
-        Dim intRow As Integer
         Dim udtBara As New ClsSITZ.ClsSITZ.Data_M
 
-        intIndex = 0
-        intRow = 0
 
         With gobjSETMF
             .mintKaisya = gintIni会社
@@ -1059,7 +1056,7 @@ Friend Module modH0302NS
         strSQL += "  AND A.BGYO = 0 "
 
         ' Company, store and terminal are integers written straight into the SQL text.
-        strSQL += "  AND G.KAISYA = " & (gintIni会社).ToString
+        strSQL += "  AND G.KAISYA = " & gintIni会社.ToString
         strSQL += "  AND G.TENPO = " & intTenpo.ToString
         strSQL += "  AND G.DENPR = 1 "
         strSQL += "  AND G.DELDATE = 0 "
@@ -1067,7 +1064,7 @@ Friend Module modH0302NS
         If blnMonitor = False Then
             ' Printing is limited to slips from this terminal. The monitor sees every terminal
             ' of the store.
-            strSQL += "  AND G.TNMTNO = " & (gintIni端末).ToString
+            strSQL += "  AND G.TNMTNO = " & gintIni端末.ToString
         End If
 
         ' Every master join is an outer join (+), so a line still appears when its product,
@@ -1161,7 +1158,7 @@ Friend Module modH0302NS
         strSQL += "  AND A.DENP  = G.DENP "
         strSQL += "  AND A.BGYO = 0 "
 
-        strSQL += "  AND G.KAISYA = " & (gintIni会社).ToString
+        strSQL += "  AND G.KAISYA = " & gintIni会社.ToString
 
         strSQL += "  AND G.DELDATE = 0 "
 
@@ -1195,12 +1192,7 @@ Friend Module modH0302NS
         strSQL += "  AND A.KAISYA = F.KAISYA(+)"
         strSQL += "  AND A.BUMON  = F.CD(+)"
 
-        ' Both modes order by line number only.
-        If blnMonitor = True Then
-            strSQL += " ORDER BY A.GYO "
-        Else
-            strSQL += " ORDER BY A.GYO "
-        End If
+        strSQL += " ORDER BY A.GYO "
 
         Return strSQL
 
