@@ -417,44 +417,44 @@ Partial Public Class frmH0301NS
 
         Dim strData() As String
         strData = Split(mXml画面定義.Xml区分, ",")
-        sub各項目定義変換処理(strData, 2)
+        sub各項目定義変換処理(strData, KeyCtrl.区分)
         '定義データを変換して画面項目用配列にセット
 
         strData = Split(mXml画面定義.Xml委託仕入, ",")
-        sub各項目定義変換処理(strData, 3)
+        sub各項目定義変換処理(strData, KeyCtrl.委託仕入)
 
         strData = Split(mXml画面定義.Xml特売仕入, ",")
-        sub各項目定義変換処理(strData, 4)
+        sub各項目定義変換処理(strData, KeyCtrl.特売仕入)
 
         strData = Split(mXml画面定義.Xml伝票印刷, ",")
-        sub各項目定義変換処理(strData, 5)
+        sub各項目定義変換処理(strData, KeyCtrl.伝票印刷)
 
         strData = Split(mXml画面定義.Xml店舗, ",")
-        sub各項目定義変換処理(strData, 6)
+        sub各項目定義変換処理(strData, KeyCtrl.店舗)
 
         strData = Split(mXml画面定義.Xml仕入先, ",")
-        sub各項目定義変換処理(strData, 7)
+        sub各項目定義変換処理(strData, KeyCtrl.仕入先)
 
         strData = Split(mXml画面定義.Xml担当者, ",")
-        sub各項目定義変換処理(strData, 8)
+        sub各項目定義変換処理(strData, KeyCtrl.担当者)
 
         strData = Split(mXml画面定義.Xml備考, ",")
-        sub各項目定義変換処理(strData, 9)
+        sub各項目定義変換処理(strData, KeyCtrl.備考)
 
         strData = Split(mXml画面定義.Xml帳合先, ",")
-        sub各項目定義変換処理(strData, 10)
+        sub各項目定義変換処理(strData, KeyCtrl.帳合先)
 
         strData = Split(mXml画面定義.Xml処理日付, ",")
-        sub各項目定義変換処理(strData, 11)
+        sub各項目定義変換処理(strData, KeyCtrl.処理日付)
 
         strData = Split(mXml画面定義.Xml伝票日付, ",")
-        sub各項目定義変換処理(strData, 12)
+        sub各項目定義変換処理(strData, KeyCtrl.伝票日付)
 
         strData = Split(mXml画面定義.Xml伝票番号, ",")
-        sub各項目定義変換処理(strData, 13)
+        sub各項目定義変換処理(strData, KeyCtrl.伝票番号)
 
         strData = Split(mXml画面定義.Xml発注伝番, ",")
-        sub各項目定義変換処理(strData, 14)
+        sub各項目定義変換処理(strData, KeyCtrl.発注伝番)
 
 
     End Sub
@@ -482,23 +482,23 @@ Partial Public Class frmH0301NS
         With Me
             ' The first argument is the element of gudt項目Data0301 filled from the XML entry for
             ' the same field.
-            subSet画面項目属性(2, .lbl区分, .cboKUBUN)
-            subSet画面項目属性(3, Nothing, .chkItaku)
-            subSet画面項目属性(4, Nothing, .chkTOKUBAI)
-            subSet画面項目属性(5, Nothing, .chkPrint)
+            subSet画面項目属性(KeyCtrl.区分, .lbl区分, .cboKUBUN)
+            subSet画面項目属性(KeyCtrl.委託仕入, Nothing, .chkItaku)
+            subSet画面項目属性(KeyCtrl.特売仕入, Nothing, .chkTOKUBAI)
+            subSet画面項目属性(KeyCtrl.伝票印刷, Nothing, .chkPrint)
 
-            subSet画面項目属性(6, .lblTenpoCD, .txtTenpo, .lblTenpoNM)
-            subSet画面項目属性(7, .lblSiireCD, .txtSiire, .lblSiireNM)
-            subSet画面項目属性(8, .lblTantoCD, .txtTanto, .lblTantoNM)
-            subSet画面項目属性(9, .lblBiko, .txtBiko)
-            subSet画面項目属性(10, .lblTyouaiCD, .txtTyouai, lblTyouaiNM)
-            subSet画面項目属性(11, .lblSDate, .txtSDate)
-            subSet画面項目属性(12, .lblDDate, .txtDDate)
-            subSet画面項目属性(13, .lblDenp, .txtDenp)
-            subSet画面項目属性(14, .lblH_Denp, .txtH_Denp)
+            subSet画面項目属性(KeyCtrl.店舗, .lblTenpoCD, .txtTenpo, .lblTenpoNM)
+            subSet画面項目属性(KeyCtrl.仕入先, .lblSiireCD, .txtSiire, .lblSiireNM)
+            subSet画面項目属性(KeyCtrl.担当者, .lblTantoCD, .txtTanto, .lblTantoNM)
+            subSet画面項目属性(KeyCtrl.備考, .lblBiko, .txtBiko)
+            subSet画面項目属性(KeyCtrl.帳合先, .lblTyouaiCD, .txtTyouai, lblTyouaiNM)
+            subSet画面項目属性(KeyCtrl.処理日付, .lblSDate, .txtSDate)
+            subSet画面項目属性(KeyCtrl.伝票日付, .lblDDate, .txtDDate)
+            subSet画面項目属性(KeyCtrl.伝票番号, .lblDenp, .txtDenp)
+            subSet画面項目属性(KeyCtrl.発注伝番, .lblH_Denp, .txtH_Denp)
             ' The Integer converts to Boolean, so any nonzero level, negative included, shows
             ' cboTyouai. subSet画面項目属性 needs a level above zero.
-            .cboTyouai.Visible = gudt項目Data0301(10).intLevel
+            .cboTyouai.Visible = gudt項目Data0301(KeyCtrl.帳合先).intLevel
         End With
     End Sub
     Private Sub subSet画面項目属性(ByVal intI As Integer, ByVal lbl項目名 As Label, ByVal NnsTxt As Control, Optional ByVal lblコメント As Label = Nothing)
@@ -519,8 +519,8 @@ Partial Public Class frmH0301NS
                 NnsTxt.TabIndex = .intIndex
                 NnsTxt.TabStop = (.intTabStop <> 0)
                 If lblコメント IsNot Nothing Then lblコメント.Visible = True
-                ' Element 7 is the supplier, and the total label is shown along with it.
-                If intI = 7 Then lblSOUGAKU.Visible = True          '実行時には総額を表示
+                ' The total label is shown along with the supplier.
+                If intI = KeyCtrl.仕入先 Then lblSOUGAKU.Visible = True          '実行時には総額を表示
 
             End If
         End With

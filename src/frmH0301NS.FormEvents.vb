@@ -495,19 +495,19 @@ Partial Public Class frmH0301NS
         Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(XmlData))
 
         'XMLシリアライズを実行する
-        mXml画面定義.Xml区分 = fncMake1Line(gudt項目Data0301(2))
-        mXml画面定義.Xml委託仕入 = fncMake1Line(gudt項目Data0301(3))
-        mXml画面定義.Xml特売仕入 = fncMake1Line(gudt項目Data0301(4))
-        mXml画面定義.Xml伝票印刷 = fncMake1Line(gudt項目Data0301(5))
-        mXml画面定義.Xml店舗 = fncMake1Line(gudt項目Data0301(6))
-        mXml画面定義.Xml仕入先 = fncMake1Line(gudt項目Data0301(7))
-        mXml画面定義.Xml担当者 = fncMake1Line(gudt項目Data0301(8))
-        mXml画面定義.Xml備考 = fncMake1Line(gudt項目Data0301(9))
-        mXml画面定義.Xml帳合先 = fncMake1Line(gudt項目Data0301(10))
-        mXml画面定義.Xml処理日付 = fncMake1Line(gudt項目Data0301(11))
-        mXml画面定義.Xml伝票日付 = fncMake1Line(gudt項目Data0301(12))
-        mXml画面定義.Xml伝票番号 = fncMake1Line(gudt項目Data0301(13))
-        mXml画面定義.Xml発注伝番 = fncMake1Line(gudt項目Data0301(14))
+        mXml画面定義.Xml区分 = fncMake1Line(gudt項目Data0301(KeyCtrl.区分))
+        mXml画面定義.Xml委託仕入 = fncMake1Line(gudt項目Data0301(KeyCtrl.委託仕入))
+        mXml画面定義.Xml特売仕入 = fncMake1Line(gudt項目Data0301(KeyCtrl.特売仕入))
+        mXml画面定義.Xml伝票印刷 = fncMake1Line(gudt項目Data0301(KeyCtrl.伝票印刷))
+        mXml画面定義.Xml店舗 = fncMake1Line(gudt項目Data0301(KeyCtrl.店舗))
+        mXml画面定義.Xml仕入先 = fncMake1Line(gudt項目Data0301(KeyCtrl.仕入先))
+        mXml画面定義.Xml担当者 = fncMake1Line(gudt項目Data0301(KeyCtrl.担当者))
+        mXml画面定義.Xml備考 = fncMake1Line(gudt項目Data0301(KeyCtrl.備考))
+        mXml画面定義.Xml帳合先 = fncMake1Line(gudt項目Data0301(KeyCtrl.帳合先))
+        mXml画面定義.Xml処理日付 = fncMake1Line(gudt項目Data0301(KeyCtrl.処理日付))
+        mXml画面定義.Xml伝票日付 = fncMake1Line(gudt項目Data0301(KeyCtrl.伝票日付))
+        mXml画面定義.Xml伝票番号 = fncMake1Line(gudt項目Data0301(KeyCtrl.伝票番号))
+        mXml画面定義.Xml発注伝番 = fncMake1Line(gudt項目Data0301(KeyCtrl.発注伝番))
         serializer.Serialize(objStreamWriter, mXml画面定義)
 
         objStreamWriter.Close()
@@ -534,7 +534,7 @@ Partial Public Class frmH0301NS
                 mrsMeisai.ReadOnly = False  'Grid 可
                 ' Checked only when item 5 is set to true and the box is visible; CBool needs a
                 ' value such as True, False or a number.
-                chkPrint.Checked = CBool(gudt項目Data0301(5).strNewSet) And chkPrint.Visible
+                chkPrint.Checked = CBool(gudt項目Data0301(KeyCtrl.伝票印刷).strNewSet) And chkPrint.Visible
             Case 処理Mode.削除
                 Me.BackColor = gcolB削除
                 pnlKey.BackColor = gcolB削除

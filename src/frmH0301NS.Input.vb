@@ -91,12 +91,12 @@ Partial Public Class frmH0301NS
         lblSOUGAKU.Refresh()
     End Function
     ''' <summary>
-    ''' Indices 2 to 14 address both mctrlKey and gudt項目Data0301. An entry is reset when its intInit
-    ''' is above 0, or for all entries when bln初期化 is True. Index 9 falls to Case Else.
+    ''' Items 区分 to 発注伝番 address both mctrlKey and gudt項目Data0301. An entry is reset when
+    ''' its intInit is above 0, or for all entries when bln初期化 is True. 備考 falls to Case Else.
     ''' </summary>
     Private Sub subInit_KeyControl(ByVal bln初期化 As Boolean)
 
-        For i As Integer = 2 To 14
+        For i As Integer = KeyCtrl.区分 To KeyCtrl.発注伝番
 
             '初期化？
             If 0 < gudt項目Data0301(i).intInit Or bln初期化 Then
@@ -104,19 +104,19 @@ Partial Public Class frmH0301NS
                 ' Validated handlers show no message for values set here.
                 mblnChk_Cancel = True
                 Select Case i
-                    Case 2
+                    Case KeyCtrl.区分
                         '伝票区分
                         cboKUBUN.SelectedIndex = CType(gudt項目Data0301(i).strNewSet, Integer)
-                    Case 3
+                    Case KeyCtrl.委託仕入
                         '委託
                         chkItaku.Checked = CType(gudt項目Data0301(i).strNewSet, Boolean) And chkItaku.Visible
-                    Case 4
+                    Case KeyCtrl.特売仕入
                         '特売
                         chkTOKUBAI.Checked = CType(gudt項目Data0301(i).strNewSet, Boolean) And chkTOKUBAI.Visible
-                    Case 5
+                    Case KeyCtrl.伝票印刷
                         'プリント
                         chkPrint.Checked = CType(gudt項目Data0301(i).strNewSet, Boolean) And chkPrint.Visible
-                    Case 6
+                    Case KeyCtrl.店舗
                         '出荷店舗
                         If gintIni処理店舗 <> 99999 Then
                             mctrlKey(i).Text = gintIni処理店舗.ToString
@@ -125,16 +125,16 @@ Partial Public Class frmH0301NS
                             mctrlKey(i).Text = gintIni店舗.ToString
                             lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni店舗)
                         End If
-                    Case 7
+                    Case KeyCtrl.仕入先
                         '仕入先
                         mctrlKey(i).Text = gudt項目Data0301(i).strNewSet
                         lblSiireNM.Text = ""
                         lblSOUGAKU.Text = ""
-                    Case 8
+                    Case KeyCtrl.担当者
                         '担当者
                         mctrlKey(i).Text = glngIni担当者.ToString
                         lblTantoNM.Text = fncGetNM_MyTable(gdtbTANTO, glngIni担当者)
-                    Case 10
+                    Case KeyCtrl.帳合先
                         '帳合先   
                         mctrlKey(i).Text = gudt項目Data0301(i).strNewSet
                         ' A hidden field is forced to "0", which the header check accepts without
@@ -143,7 +143,7 @@ Partial Public Class frmH0301NS
                             mctrlKey(i).Text = "0"
                         End If
                         lblTyouaiNM.Text = ""
-                    Case 11, 12
+                    Case KeyCtrl.処理日付, KeyCtrl.伝票日付
                         '処理日、伝票日付
                         If 0 = fncCheck_CInt(gudt項目Data0301(i).strNewSet) Then
                             mctrlKey(i).Text = ""
@@ -162,22 +162,22 @@ Partial Public Class frmH0301NS
 
     End Sub
     ''' <summary>
-    ''' Focuses the first entry from 2 to 14 whose intFocus is above 0, otherwise entry 2. The flag
-    ''' keeps the lock-date check quiet for the control being left.
+    ''' Focuses the first entry from 区分 to 発注伝番 whose intFocus is above 0, otherwise 区分.
+    ''' The flag keeps the lock-date check quiet for the control being left.
     ''' </summary>
     Private Sub subSetFocus_KeyControl()
 
         '初期フォーカス設定か？
         mblnChk_Cancel = True
 
-        For i As Integer = 2 To 14
+        For i As Integer = KeyCtrl.区分 To KeyCtrl.発注伝番
             If 0 < gudt項目Data0301(i).intFocus Then
                 mctrlKey(i).Focus()
                 mblnChk_Cancel = False
                 Exit Sub
             End If
         Next i
-        mctrlKey(2).Focus()
+        mctrlKey(KeyCtrl.区分).Focus()
 
         mblnChk_Cancel = False
     End Sub
@@ -190,33 +190,33 @@ Partial Public Class frmH0301NS
         Dim strMsg As String = ""
 
         '必須入力項目の再チェック
-        Dim i As Integer = 6
-        ' Index 9 is not required. Exit Do stops at the first empty field, and i keeps its index
+        Dim i As Integer = KeyCtrl.店舗
+        ' 備考 is not required. Exit Do stops at the first empty field, and i keeps its index
         ' so focus can go to it.
-        Do While i <= 14
-            If i <> 9 Then
+        Do While i <= KeyCtrl.発注伝番
+            If i <> KeyCtrl.備考 Then
                 If mctrlKey(i).Text = "" Then
                     Select Case i
-                        Case 6
+                        Case KeyCtrl.店舗
                             strMsg = mXml画面定義.XmlTENPO & "番号の入力がありません"
-                        Case 7
+                        Case KeyCtrl.仕入先
                             strMsg = mXml画面定義.XmlSIIRE & "の入力がありません"
-                        Case 8
+                        Case KeyCtrl.担当者
                             strMsg = mXml画面定義.XmlTANTO & "の入力がありません"
-                        Case 10
+                        Case KeyCtrl.帳合先
                             ' When the field is hidden, strMsg stays empty, so this empty field
                             ' raises no message.
                             If txtTyouai.Visible Then
                                 strMsg = "帳合先の入力がありません"
                             End If
-                        Case 11
+                        Case KeyCtrl.処理日付
                             strMsg = "処理日の入力がありません"
-                        Case 12
+                        Case KeyCtrl.伝票日付
                             strMsg = "伝票日付の入力がありません"
 
-                        Case 13
+                        Case KeyCtrl.伝票番号
                             strMsg = "伝票番号の入力がありません"
-                        Case 9
+                        Case KeyCtrl.備考
                     End Select
                     Exit Do
                 End If
@@ -231,20 +231,20 @@ Partial Public Class frmH0301NS
         '出荷店舗
         If "未登録" = fncGetNM_MyTable(gdtbTENPO, CType(txtTenpo.Text, Integer)) Then
             strMsg = mXml画面定義.XmlTENPO & "番号の登録がありません"
-            i = 6
+            i = KeyCtrl.店舗
         End If
         '仕入先
         If "" = strMsg Then
             If "未登録" = fncGetNM_MyTable(gdtbSIIRE, CType(txtSiire.Text, Integer)) Then
                 strMsg = mXml画面定義.XmlSIIRE & "の登録がありません"
-                i = 7
+                i = KeyCtrl.仕入先
             End If
         End If
         '担当者
         If "" = strMsg Then
             If "未登録" = fncGetNM_MyTable(gdtbTANTO, CType(txtTanto.Text, Integer)) Then
                 strMsg = mXml画面定義.XmlTANTO & "番号の登録がありません"
-                i = 8
+                i = KeyCtrl.担当者
             End If
         End If
         '帳合先
@@ -256,7 +256,7 @@ Partial Public Class frmH0301NS
                 If txtTyouai.Visible Then
                     If "未登録" = fncGetNM_MyTable(gdtbTYOUAI, CType(txtTyouai.Text, Integer)) Then
                         strMsg = "正しい帳合先ではありません"
-                        i = 10
+                        i = KeyCtrl.帳合先
                     End If
 
                 End If
@@ -269,7 +269,7 @@ Partial Public Class frmH0301NS
             Return False
         Else
             ' A voucher number of 0 is rejected without a message.
-            If CType(mctrlKey(13).Text.Trim, Integer) = 0 Then
+            If CType(mctrlKey(KeyCtrl.伝票番号).Text.Trim, Integer) = 0 Then
                 Return False
             End If
             Return True

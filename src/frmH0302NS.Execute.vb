@@ -10,8 +10,8 @@ Partial Public Class frmH0302NS
     Private Const C_FILE_MyXML As String = "\INI\H0302NS_仕入入力.xml"
 
     ''' <summary>
-    ''' Overwrites the file (no append) in the system default ANSI code page. Items 2 to 13 go to
-    ''' the XML fields one by one.
+    ''' Overwrites the file (no append) in the system default ANSI code page. Items 区分 to 伝票番号 go
+    ''' to the XML fields one by one.
     ''' </summary>
     Private Sub subSaveMyXML()
 
@@ -20,18 +20,18 @@ Partial Public Class frmH0302NS
         Dim objXmlSerializer As New XmlSerializer(GetType(XmlData))
 
         '現行をXMLにセット
-        mXml画面定義.Xml区分 = fncMake1Line(gudt項目Data0302(2))
-        mXml画面定義.Xml委託仕入 = fncMake1Line(gudt項目Data0302(3))
-        mXml画面定義.Xml特売仕入 = fncMake1Line(gudt項目Data0302(4))
-        mXml画面定義.Xml伝票印刷 = fncMake1Line(gudt項目Data0302(5))
-        mXml画面定義.Xml店舗 = fncMake1Line(gudt項目Data0302(6))
-        mXml画面定義.Xml仕入先 = fncMake1Line(gudt項目Data0302(7))
-        mXml画面定義.Xml担当者 = fncMake1Line(gudt項目Data0302(8))
-        mXml画面定義.Xml備考 = fncMake1Line(gudt項目Data0302(9))
-        mXml画面定義.Xml帳合先 = fncMake1Line(gudt項目Data0302(10))
-        mXml画面定義.Xml処理日付 = fncMake1Line(gudt項目Data0302(11))
-        mXml画面定義.Xml伝票日付 = fncMake1Line(gudt項目Data0302(12))
-        mXml画面定義.Xml伝票番号 = fncMake1Line(gudt項目Data0302(13))
+        mXml画面定義.Xml区分 = fncMake1Line(gudt項目Data0302(KeyCtrl.区分))
+        mXml画面定義.Xml委託仕入 = fncMake1Line(gudt項目Data0302(KeyCtrl.委託仕入))
+        mXml画面定義.Xml特売仕入 = fncMake1Line(gudt項目Data0302(KeyCtrl.特売仕入))
+        mXml画面定義.Xml伝票印刷 = fncMake1Line(gudt項目Data0302(KeyCtrl.伝票印刷))
+        mXml画面定義.Xml店舗 = fncMake1Line(gudt項目Data0302(KeyCtrl.店舗))
+        mXml画面定義.Xml仕入先 = fncMake1Line(gudt項目Data0302(KeyCtrl.仕入先))
+        mXml画面定義.Xml担当者 = fncMake1Line(gudt項目Data0302(KeyCtrl.担当者))
+        mXml画面定義.Xml備考 = fncMake1Line(gudt項目Data0302(KeyCtrl.備考))
+        mXml画面定義.Xml帳合先 = fncMake1Line(gudt項目Data0302(KeyCtrl.帳合先))
+        mXml画面定義.Xml処理日付 = fncMake1Line(gudt項目Data0302(KeyCtrl.処理日付))
+        mXml画面定義.Xml伝票日付 = fncMake1Line(gudt項目Data0302(KeyCtrl.伝票日付))
+        mXml画面定義.Xml伝票番号 = fncMake1Line(gudt項目Data0302(KeyCtrl.伝票番号))
 
         'XMLファイル保存
         objXmlSerializer.Serialize(objStreamWriter, mXml画面定義)
@@ -68,7 +68,7 @@ Partial Public Class frmH0302NS
                 '表示切り替え
                 mrsMeisai.ReadOnly = False
                 '項目前回入力値セット
-                chkPrint.Checked = CBool(gudt項目Data0302(5).strNewSet) And chkPrint.Visible
+                chkPrint.Checked = CBool(gudt項目Data0302(KeyCtrl.伝票印刷).strNewSet) And chkPrint.Visible
 
             Case 処理Mode.削除
                 Me.BackColor = gcolB削除

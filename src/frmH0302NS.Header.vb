@@ -137,27 +137,27 @@ Partial Public Class frmH0302NS
         Dim intLPCnt As Integer
 
         '***ヘッダ
-        For intLPCnt = 2 To 13
-            ' Items 2 to 13 are the header controls in mctrlKey; an item is reset when it is
+        For intLPCnt = KeyCtrl.区分 To KeyCtrl.伝票番号
+            ' Items 区分 to 伝票番号 are the header controls in mctrlKey; an item is reset when it is
             ' marked for init, or always when bln初期化 is True.
             If gudt項目Data0302(intLPCnt).intInit > 0 Or bln初期化 = True Then
                 ' Set so that the checks run by the focus and key handlers are skipped while the
                 ' program writes the values; cleared once after the loop.
                 mblnChk_Cancel = True               '各KeyDwon無効用
                 Select Case intLPCnt
-                    Case 2
+                    Case KeyCtrl.区分
                         cboKUBUN.SelectedIndex = CInt(gudt項目Data0302(intLPCnt).strNewSet)
 
-                    Case 3
+                    Case KeyCtrl.委託仕入
                         chkItaku.Checked = CBool(gudt項目Data0302(intLPCnt).strNewSet) And chkItaku.Visible
 
-                    Case 4
+                    Case KeyCtrl.特売仕入
                         chkTOKUBAI.Checked = CBool(gudt項目Data0302(intLPCnt).strNewSet) And chkTOKUBAI.Visible
 
-                    Case 5
+                    Case KeyCtrl.伝票印刷
                         chkPrint.Checked = CBool(gudt項目Data0302(intLPCnt).strNewSet) And chkPrint.Visible
 
-                    Case 6 ''初期値は進行中ファイル、または院内在庫管理マスタより
+                    Case KeyCtrl.店舗 ''初期値は進行中ファイル、または院内在庫管理マスタより
 
                         ' When gintIni処理店舗 is 99999, the store comes from gintIni店舗 instead.
                         If gintIni処理店舗 <> 99999 Then
@@ -167,20 +167,20 @@ Partial Public Class frmH0302NS
                             mctrlKey(intLPCnt).Text = gintIni店舗.ToString
                             lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni店舗)
                         End If
-                    Case 7 '空白で初期化
+                    Case KeyCtrl.仕入先 '空白で初期化
                         mctrlKey(intLPCnt).Text = gudt項目Data0302(intLPCnt).strNewSet
                         lblSiireNM.Text = ""
                         lblSOUGAKU.Text = ""
-                    Case 8
+                    Case KeyCtrl.担当者
                         mctrlKey(intLPCnt).Text = glngIni担当者.ToString
                         lblTantoNM.Text = fncGetNM_MyTable(gdtbTANTO, glngIni担当者)
-                    Case 10
+                    Case KeyCtrl.帳合先
                         mctrlKey(intLPCnt).Text = gudt項目Data0302(intLPCnt).strNewSet
                         ' A hidden 帳合先 is forced to "0", which the checks on confirm treat as no
                         ' 帳合先.
                         If mctrlKey(intLPCnt).Visible = False Then mctrlKey(intLPCnt).Text = "0"
                         lblTyouaiNM.Text = ""
-                    Case 11, 12 '処理日etc  空欄　or　当日日付で初期化
+                    Case KeyCtrl.処理日付, KeyCtrl.伝票日付 '処理日etc  空欄　or　当日日付で初期化
                         ' strNewSet 0 leaves the date blank; any other value fills in today's date
                         ' as yyyy/MM/dd.
                         If 0 = fncCheck_CInt(gudt項目Data0302(intLPCnt).strNewSet) Then
@@ -206,9 +206,8 @@ Partial Public Class frmH0302NS
 
         mblnChk_Cancel = True           ''Key操作無効
 
-        For intLPCnt = 2 To 13
-            ' Focus goes to the first item marked for focus; if none is marked, it goes to item 2
-            ' (kind).
+        For intLPCnt = KeyCtrl.区分 To KeyCtrl.伝票番号
+            ' Focus goes to the first item marked for focus; if none is marked, it goes to 区分.
             If gudt項目Data0302(intLPCnt).intFocus > 0 Then
                 mctrlKey(intLPCnt).Focus()
                 mblnChk_Cancel = False
@@ -216,7 +215,7 @@ Partial Public Class frmH0302NS
             End If
         Next intLPCnt
 
-        mctrlKey(2).Focus()
+        mctrlKey(KeyCtrl.区分).Focus()
 
         mblnChk_Cancel = False          ''Key操作可にする
     End Sub
@@ -226,26 +225,26 @@ Partial Public Class frmH0302NS
     'ヘッダー 画面上の項目 Nullチェック(P:伝票番号&日付・仕入先・店舗・処理日・伝票日付・担当者)
     Private Function fncCheck_HeddaKeyValue() As Boolean
         Dim strMsg As String = ""
-        Dim intLPCnt As Integer = 6  '店舗から
+        Dim intLPCnt As Integer = KeyCtrl.店舗  '店舗から
 
         '伝票番号チェック
-        For intLPCnt = 6 To 13
-            ' Item 9 is not required and is skipped.
-            If intLPCnt = 9 Then Continue For
+        For intLPCnt = KeyCtrl.店舗 To KeyCtrl.伝票番号
+            ' 備考 is not required and is skipped.
+            If intLPCnt = KeyCtrl.備考 Then Continue For
             If mctrlKey(intLPCnt).Text = "" Then
                 Select Case intLPCnt
-                    Case 6
+                    Case KeyCtrl.店舗
                         strMsg = mXml画面定義.XmlTENPO & "番号の入力がありません"
                         ' Exit For leaves intLPCnt on the blank item, so the focus after the
                         ' message lands on that control.
                         Exit For
-                    Case 7
+                    Case KeyCtrl.仕入先
                         strMsg = mXml画面定義.XmlSIIRE & "の入力がありません"
                         Exit For
-                    Case 8
+                    Case KeyCtrl.担当者
                         strMsg = mXml画面定義.XmlTANTO & "の入力がありません"
                         Exit For
-                    Case 10  '帳合先
+                    Case KeyCtrl.帳合先
                         '入力できない場合
                         If txtTyouai.Visible = False Then
                             Exit For
@@ -253,13 +252,13 @@ Partial Public Class frmH0302NS
                             strMsg = "帳合先の入力がありません"
                             Exit For
                         End If
-                    Case 11
+                    Case KeyCtrl.処理日付
                         strMsg = "処理日の入力がありません"
                         Exit For
-                    Case 12
+                    Case KeyCtrl.伝票日付
                         strMsg = "伝票日付の入力がありません"
                         Exit For
-                    Case 13
+                    Case KeyCtrl.伝票番号
                         strMsg = "伝票番号の入力がありません"
                         Exit For
                 End Select
@@ -276,25 +275,25 @@ Partial Public Class frmH0302NS
         '店舗
         If "未登録" = fncGetNM_MyTable(gdtbTENPO, CInt(txtTenpo.Text)) Then
             strMsg = mXml画面定義.XmlTENPO & "番号の登録がありません"
-            intLPCnt = 6
+            intLPCnt = KeyCtrl.店舗
         End If
 
         '仕入先
         If strMsg = "" AndAlso "未登録" = fncGetNM_MyTable(gdtbSIIRE, CInt(txtSiire.Text)) Then
             strMsg = mXml画面定義.XmlSIIRE & "の登録がありません"
-            intLPCnt = 7
+            intLPCnt = KeyCtrl.仕入先
         End If
 
         '担当者
         If strMsg = "" AndAlso "未登録" = fncGetNM_MyTable(gdtbTANTO, CInt(txtTanto.Text)) Then
             strMsg = mXml画面定義.XmlTANTO & "番号の登録がありません"
-            intLPCnt = 8
+            intLPCnt = KeyCtrl.担当者
         End If
 
         ' 帳合先が表示で、0以外　画面上項目より
         If strMsg = "" AndAlso (txtTyouai.Text <> "0") AndAlso txtTyouai.Visible AndAlso "未登録" = fncGetNM_MyTable(gdtbTYOUAI, CInt(txtTyouai.Text)) Then
             strMsg = "正しい帳合先ではりません"
-            intLPCnt = 10
+            intLPCnt = KeyCtrl.帳合先
         End If
 
         If strMsg <> "" Then
@@ -304,7 +303,7 @@ Partial Public Class frmH0302NS
         End If
 
         ' A slip number of 0 fails the check without a message.
-        If CInt(mctrlKey(13).Text.Trim) = 0 Then Return False
+        If CInt(mctrlKey(KeyCtrl.伝票番号).Text.Trim) = 0 Then Return False
 
         Return True
     End Function

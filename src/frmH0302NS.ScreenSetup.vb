@@ -223,40 +223,40 @@ Partial Public Class frmH0302NS
 
         '画面項目Data(2)＝区分 取得
         strWK = Split(mXml画面定義.Xml区分, ",")
-        sub各項目定義変換処理(strWK, 2)
+        sub各項目定義変換処理(strWK, KeyCtrl.区分)
         '画面項目Data(3)＝委託仕入 取得 
         strWK = Split(mXml画面定義.Xml委託仕入, ",")
-        sub各項目定義変換処理(strWK, 3)
+        sub各項目定義変換処理(strWK, KeyCtrl.委託仕入)
         '画面項目Data(4)＝特売仕入 取得 
         strWK = Split(mXml画面定義.Xml特売仕入, ",")
-        sub各項目定義変換処理(strWK, 4)
+        sub各項目定義変換処理(strWK, KeyCtrl.特売仕入)
         '画面項目Data(5)＝伝票印刷 取得 
         strWK = Split(mXml画面定義.Xml伝票印刷, ",")
-        sub各項目定義変換処理(strWK, 5)
+        sub各項目定義変換処理(strWK, KeyCtrl.伝票印刷)
         '画面項目Data(6)＝店舗 取得
         strWK = Split(mXml画面定義.Xml店舗, ",")
-        sub各項目定義変換処理(strWK, 6)
+        sub各項目定義変換処理(strWK, KeyCtrl.店舗)
         '画面項目Data(7)＝仕入先 取得
         strWK = Split(mXml画面定義.Xml仕入先, ",")
-        sub各項目定義変換処理(strWK, 7)
+        sub各項目定義変換処理(strWK, KeyCtrl.仕入先)
         '画面項目Data(8)＝担当者 取得 
         strWK = Split(mXml画面定義.Xml担当者, ",")
-        sub各項目定義変換処理(strWK, 8)
+        sub各項目定義変換処理(strWK, KeyCtrl.担当者)
         '画面項目Data(9)＝備考 取得 
         strWK = Split(mXml画面定義.Xml備考, ",")
-        sub各項目定義変換処理(strWK, 9)
+        sub各項目定義変換処理(strWK, KeyCtrl.備考)
         '画面項目Data(10)＝帳合先 取得 
         strWK = Split(mXml画面定義.Xml帳合先, ",")
-        sub各項目定義変換処理(strWK, 10)
+        sub各項目定義変換処理(strWK, KeyCtrl.帳合先)
         '画面項目Data(11)＝処理日付 取得 
         strWK = Split(mXml画面定義.Xml処理日付, ",")
-        sub各項目定義変換処理(strWK, 11)
+        sub各項目定義変換処理(strWK, KeyCtrl.処理日付)
         '画面項目Data(12)＝伝票日付 取得
         strWK = Split(mXml画面定義.Xml伝票日付, ",")
-        sub各項目定義変換処理(strWK, 12)
+        sub各項目定義変換処理(strWK, KeyCtrl.伝票日付)
         '画面項目Data(13)＝伝票番号 取得 
         strWK = Split(mXml画面定義.Xml伝票番号, ",")
-        sub各項目定義変換処理(strWK, 13) 'Add 2011/10/04
+        sub各項目定義変換処理(strWK, KeyCtrl.伝票番号) 'Add 2011/10/04
 
     End Sub
     ''' *********************************************************************************
@@ -298,22 +298,22 @@ Partial Public Class frmH0302NS
     ''' *************************************************************************************
     Private Sub sub画面項目セット処理()
         With Me
-            subSet画面項目属性(2, .lbl区分, .cboKUBUN)
-            subSet画面項目属性(3, Nothing, .chkItaku)
-            subSet画面項目属性(4, Nothing, .chkTOKUBAI)
-            subSet画面項目属性(5, Nothing, .chkPrint)
-            subSet画面項目属性(6, .lblTenpoCD, .txtTenpo, .lblTenpoNM)
-            subSet画面項目属性(7, .lblSiireCD, .txtSiire, .lblSiireNM)
-            subSet画面項目属性(8, .lblTantoCD, .txtTanto, .lblTantoNM)
-            subSet画面項目属性(9, .lblBiko, .txtBiko)
-            subSet画面項目属性(10, .lblTyouaiCD, .txtTyouai, .lblTyouaiNM)
-            subSet画面項目属性(11, .lblSDate, .txtSDate)
-            subSet画面項目属性(12, .lblDDate, .txtDDate)
-            subSet画面項目属性(13, .lblDenp, .txtDenp)
+            subSet画面項目属性(KeyCtrl.区分, .lbl区分, .cboKUBUN)
+            subSet画面項目属性(KeyCtrl.委託仕入, Nothing, .chkItaku)
+            subSet画面項目属性(KeyCtrl.特売仕入, Nothing, .chkTOKUBAI)
+            subSet画面項目属性(KeyCtrl.伝票印刷, Nothing, .chkPrint)
+            subSet画面項目属性(KeyCtrl.店舗, .lblTenpoCD, .txtTenpo, .lblTenpoNM)
+            subSet画面項目属性(KeyCtrl.仕入先, .lblSiireCD, .txtSiire, .lblSiireNM)
+            subSet画面項目属性(KeyCtrl.担当者, .lblTantoCD, .txtTanto, .lblTantoNM)
+            subSet画面項目属性(KeyCtrl.備考, .lblBiko, .txtBiko)
+            subSet画面項目属性(KeyCtrl.帳合先, .lblTyouaiCD, .txtTyouai, .lblTyouaiNM)
+            subSet画面項目属性(KeyCtrl.処理日付, .lblSDate, .txtSDate)
+            subSet画面項目属性(KeyCtrl.伝票日付, .lblDDate, .txtDDate)
+            subSet画面項目属性(KeyCtrl.伝票番号, .lblDenp, .txtDenp)
 
             ' This test is not the level > 0 test that subSet画面項目属性 uses. The combo shows for any
-            ' nonzero level of entry 10.
-            .cboTyouai.Visible = gudt項目Data0302(10).intLevel <> 0
+            ' nonzero level of 帳合先.
+            .cboTyouai.Visible = gudt項目Data0302(KeyCtrl.帳合先).intLevel <> 0
 
         End With
 
@@ -368,7 +368,7 @@ Partial Public Class frmH0302NS
                 ' The supplier entry also shows lblSOUGAKU. Nothing here hides it, so when the
                 ' supplier is hidden that label keeps its designer setting.
                 Select Case intI
-                    Case 7
+                    Case KeyCtrl.仕入先
                         lblSOUGAKU.Visible = True
                 End Select
 
