@@ -343,7 +343,7 @@ Partial Public Class frmH0301NS
             .mcntFPcolFColor(17) = Color.Black
 
             ' blnFkeyUse needs room for index 24; index 0 is not copied.
-            For intI As Integer = 1 To 24
+            For intI As Integer = 1 To C_MAX_Fkey
                 blnFkeyUse(intI) = .mcntFPintF_FUNC(intI)
             Next
         End With

@@ -170,7 +170,7 @@ Partial Public Class frmH0301NS
     ''' </summary>
     Private Sub subFkey_Function()
         Dim intI As Integer
-        For intI = 1 To 24
+        For intI = 1 To C_MAX_Fkey
 
             CntFP.mcntFPintF_FUNC(intI) = mblnFkeyUse(intI)
         Next
@@ -229,17 +229,17 @@ Partial Public Class frmH0301NS
                 End If
             End With
             'ファンクションキー設定
-            mblnFkeyUse(1) = True
-            mblnFkeyUse(3) = True
-            mblnFkeyUse(6) = False
-            mblnFkeyUse(7) = False
-            mblnFkeyUse(8) = False
+            mblnFkeyUse(F終了) = True
+            mblnFkeyUse(F中止) = True
+            mblnFkeyUse(F新規) = False
+            mblnFkeyUse(F変更) = False
+            mblnFkeyUse(F削除) = False
             mblnFkeyUse(9) = True
-            mblnFkeyUse(11) = True
-            mblnFkeyUse(12) = False
+            mblnFkeyUse(F検索) = True
+            mblnFkeyUse(F実行) = False
             mblnFkeyUse(13) = True
             ' Settings (F17) are off when gblnModeASP is True.
-            mblnFkeyUse(17) = Not (gblnModeASP)     '20141130 Mode追加
+            mblnFkeyUse(F設定) = Not (gblnModeASP)     '20141130 Mode追加
 
             mblnAction未入荷 = False
             ' The guide key F5 is on only for program ID H0301MT.
@@ -282,9 +282,9 @@ Partial Public Class frmH0301NS
             Case System.Windows.Forms.Keys.ShiftKey
                 CntFP.cntsubFP_Disp(2)
             Case Keys.F1 To Keys.F24
-                ' KeyCode minus &H70 plus 1 turns a key into its panel index, since Keys.F1 is
-                ' &H70: F1 gives 1, F12 (&H7B) gives 12 and F24 (&H87) gives 24.
-                CntFP.cntFkey_Down_Chk(e.KeyCode - &H70 + 1)
+                ' KeyCode minus Keys.F1 plus 1 turns a key into its panel index: F1 gives 1, F12
+                ' gives 12 and F24 gives 24.
+                CntFP.cntFkey_Down_Chk(e.KeyCode - Keys.F1 + 1)
             Case Keys.Up
 
                 ' Arrow keys are left to GrapeCity controls such as the grid, and to cboKUBUN so
@@ -343,32 +343,32 @@ Partial Public Class frmH0301NS
     Private Sub CntFP_cntFkey_Down(ByVal e As Integer) Handles CntFP.cntFkey_Down
         'ファンクションキー
         Select Case e
-            Case 1  '閉じる
+            Case F終了  '閉じる
                 Me.Close()
-            Case 3  '取消
+            Case F中止  '取消
                 Call sub画面初期化(False)
                 CntFP.mcntFPstrMsg = ""
                 CntFP.cntsubFP_Disp(5)
                 Call subSetFocus_KeyControl()
             Case 5  'ガイド
                 Call subSetFocus_KeyControl()
-            Case 6  '新規
+            Case F新規  '新規
                 subInit_KeyControl(True)
                 genmMode = 処理Mode.新規
                 Call sub処理区分画面設定(genmMode)
                 ' New mode turns off F11 select; change and delete turn it on.
-                mblnFkeyUse(11) = False 'Clear
+                mblnFkeyUse(F検索) = False 'Clear
                 subFkey_Function()  'ファンクションキー表示設定、Mode設定 -> Fkey必須
                 Call subSetFocus_KeyControl()
-            Case 7  '変更
+            Case F変更  '変更
                 genmMode = 処理Mode.変更
                 Call sub処理区分画面設定(genmMode)
-                mblnFkeyUse(11) = True 'Clear
+                mblnFkeyUse(F検索) = True 'Clear
                 subFkey_Function()  'ファンクションキー表示設定、Mode設定 -> Fkey必須
-            Case 8  '削除
+            Case F削除  '削除
                 genmMode = 処理Mode.削除
                 Call sub処理区分画面設定(genmMode)
-                mblnFkeyUse(11) = True 'Clear
+                mblnFkeyUse(F検索) = True 'Clear
                 subFkey_Function()  'ファンクションキー表示設定、Mode設定 -> Fkey必須
             Case 9  '未入荷
                 Using frmF As New frm未入荷選択
@@ -421,7 +421,7 @@ Partial Public Class frmH0301NS
                         End If
                     End If
                 End Using
-            Case 11 '選択
+            Case F検索 '選択
                 If fnc検索_FrmDENP_GET() = True Then
                     Dim intS_DATE As Integer
 
@@ -430,7 +430,7 @@ Partial Public Class frmH0301NS
                         Call sub表示_1伝票(genmMode)
                     End If
                 End If
-            Case 12   '実行
+            Case F実行   '実行
                 If fnc実行処理(genmMode) = True Then
                     Call sub画面初期化(False)
                     gblnFlgGuidMsg残す = True
@@ -442,7 +442,7 @@ Partial Public Class frmH0301NS
                 CntFP.cntsubFP_Disp(1)
 
                 Call subSetFocus_KeyControl()
-            Case 15 '印刷済に変更
+            Case F印刷ｸﾘｱ '印刷済に変更
                 Dim strMSG As String
                 strMSG = "伝票印刷対象となっているデータを" & vbCrLf & "　　印刷対象外に変更します。よろしいですか？"
                 ' Button2 is No, so pressing Enter cancels the update.
@@ -462,7 +462,7 @@ Partial Public Class frmH0301NS
                     CntFP.Refresh()
                 End If
                 CntFP.cntsubFP_Disp(1)
-            Case 17 '設定
+            Case F設定 '設定
                 Dim frmS As New frmH0301NS_設定
 
                 frmS.ShowDialog()
@@ -555,34 +555,34 @@ Partial Public Class frmH0301NS
         '処理区分によって項目及び背景色の設定
         Select Case enmMode
             Case 処理Mode.新規
-                mblnFkeyUse(1) = False '閉じる使用不可
-                mblnFkeyUse(3) = True  '取消
+                mblnFkeyUse(F終了) = False '閉じる使用不可
+                mblnFkeyUse(F中止) = True  '取消
                 mblnFkeyUse(5) = False 'ガイド表示
-                mblnFkeyUse(6) = False  '新規
-                mblnFkeyUse(7) = False  '変更
-                mblnFkeyUse(8) = False    '削除
+                mblnFkeyUse(F新規) = False  '新規
+                mblnFkeyUse(F変更) = False  '変更
+                mblnFkeyUse(F削除) = False    '削除
                 mblnFkeyUse(9) = mblnAction未入荷 '未入荷
-                mblnFkeyUse(11) = False  '選択
-                mblnFkeyUse(12) = True   '実行
+                mblnFkeyUse(F検索) = False  '選択
+                mblnFkeyUse(F実行) = True   '実行
                 mblnFkeyUse(13) = False   '一覧
-                mblnFkeyUse(17) = False   '設定   '20141130 Mode追加
+                mblnFkeyUse(F設定) = False   '設定   '20141130 Mode追加
 
                 lblUNSOU.Visible = False
                 txtUnsou.Visible = False
                 lblNEBIK.Visible = False        '値引き対象額 nebik
                 txtNEBIK.Visible = False
             Case 処理Mode.変更, 処理Mode.削除
-                mblnFkeyUse(1) = False        '閉じる使用不可
-                mblnFkeyUse(3) = True  '取消
+                mblnFkeyUse(F終了) = False        '閉じる使用不可
+                mblnFkeyUse(F中止) = True  '取消
                 mblnFkeyUse(5) = False  'ガイド表示
-                mblnFkeyUse(6) = False  '新規
-                mblnFkeyUse(7) = False  '変更
-                mblnFkeyUse(8) = False   '削除
+                mblnFkeyUse(F新規) = False  '新規
+                mblnFkeyUse(F変更) = False  '変更
+                mblnFkeyUse(F削除) = False   '削除
                 mblnFkeyUse(9) = False   '未入荷
-                mblnFkeyUse(11) = False  '選択
-                mblnFkeyUse(12) = True   '実行
+                mblnFkeyUse(F検索) = False  '選択
+                mblnFkeyUse(F実行) = True   '実行
                 mblnFkeyUse(13) = False   '一覧
-                mblnFkeyUse(17) = False   '設定  '20141130 Mode追加
+                mblnFkeyUse(F設定) = False   '設定  '20141130 Mode追加
 
                 ' Freight and discount fields show only in change and delete mode.
                 lblUNSOU.Visible = True

@@ -31,7 +31,7 @@ Partial Public Class frmH0301NS
     ''' <summary>
     ''' Upper bound 24 gives 25 slots, indices 0 to 24, so index 0 is available alongside 1 to 24.
     ''' </summary>
-    Dim mblnFkeyUse(24) As Boolean      'Fキー状態(ON:表示 OFF:非表示)
+    Dim mblnFkeyUse(C_MAX_Fkey) As Boolean      'Fキー状態(ON:表示 OFF:非表示)
     Dim mblnChk_Cancel As Boolean
     Dim mblnERR_On As Boolean
 
@@ -39,7 +39,7 @@ Partial Public Class frmH0301NS
     ''' <summary>
     ''' Upper bound 14 gives 15 control slots, indices 0 to 14.
     ''' </summary>
-    Dim mctrlKey(14) As Control
+    Dim mctrlKey(C_MAX_項目0301) As Control
 
     Dim mXml画面定義 As XmlData
 

@@ -91,30 +91,30 @@ Partial Public Class frmH0302NS
 
         Select Case enmMode
             Case 処理Mode.新規
-                mblnFkeyUse(1) = False
-                mblnFkeyUse(3) = True
+                mblnFkeyUse(F終了) = False
+                mblnFkeyUse(F中止) = True
                 mblnFkeyUse(5) = False
-                mblnFkeyUse(6) = False
-                mblnFkeyUse(7) = False
-                mblnFkeyUse(8) = False
-                mblnFkeyUse(9) = False
-                mblnFkeyUse(11) = False
-                mblnFkeyUse(12) = True
-                mblnFkeyUse(13) = False
-                mblnFkeyUse(17) = False
+                mblnFkeyUse(F新規) = False
+                mblnFkeyUse(F変更) = False
+                mblnFkeyUse(F削除) = False
+                mblnFkeyUse(F印刷) = False
+                mblnFkeyUse(F検索) = False
+                mblnFkeyUse(F実行) = True
+                mblnFkeyUse(F担当) = False
+                mblnFkeyUse(F設定) = False
 
             Case 処理Mode.変更, 処理Mode.削除
-                mblnFkeyUse(1) = False
-                mblnFkeyUse(3) = True
+                mblnFkeyUse(F終了) = False
+                mblnFkeyUse(F中止) = True
                 mblnFkeyUse(5) = False
-                mblnFkeyUse(6) = False
-                mblnFkeyUse(7) = False
-                mblnFkeyUse(8) = False
-                mblnFkeyUse(9) = True
-                mblnFkeyUse(11) = False
-                mblnFkeyUse(12) = True
-                mblnFkeyUse(13) = False
-                mblnFkeyUse(17) = False
+                mblnFkeyUse(F新規) = False
+                mblnFkeyUse(F変更) = False
+                mblnFkeyUse(F削除) = False
+                mblnFkeyUse(F印刷) = True
+                mblnFkeyUse(F検索) = False
+                mblnFkeyUse(F実行) = True
+                mblnFkeyUse(F担当) = False
+                mblnFkeyUse(F設定) = False
 
         End Select
 
@@ -124,7 +124,7 @@ Partial Public Class frmH0302NS
             '返品日付の自動更新の設定の場合
             If Me.cboKUBUN.SelectedIndex = 1 Or Me.cboKUBUN.SelectedIndex = 2 Or Me.cboKUBUN.SelectedIndex = 3 Or Me.cboKUBUN.SelectedIndex = 5 Then
                 '返品・返品委託・掛け落とし　返品控除の場合
-                mblnFkeyUse(9) = False
+                mblnFkeyUse(F印刷) = False
             End If
         End If
 

@@ -12,8 +12,8 @@ Partial Public Class frmH0302NS
     ''' <summary>
     ''' Indexes 1 to 24 hold the enabled state of F1 to F24. Element 0 is not used.
     ''' </summary>
-    Private mblnFkeyUse(24) As Boolean
-    Private mctrlKey(13) As System.Windows.Forms.Control
+    Private mblnFkeyUse(C_MAX_Fkey) As Boolean
+    Private mctrlKey(C_MAX_項目0302) As System.Windows.Forms.Control
     Private mlng総合計額 As Long = 0
     Private mblnDoubleAction As Boolean = False
     Private mblnFlagMT1210 As Boolean = False
@@ -318,7 +318,7 @@ Partial Public Class frmH0302NS
 
         Dim intCnt As Integer
 
-        For intCnt = 1 To 24
+        For intCnt = 1 To C_MAX_Fkey
             CntFP.mcntFPintF_FUNC(intCnt) = mblnFkeyUse(intCnt)
         Next
 
@@ -396,35 +396,35 @@ Partial Public Class frmH0302NS
             End With
 
             '処理区分にかかわらず F12:機能は使えない
-            mblnFkeyUse(1) = True
-            mblnFkeyUse(3) = True
-            mblnFkeyUse(4) = True
-            mblnFkeyUse(6) = True
-            mblnFkeyUse(7) = True
+            mblnFkeyUse(F終了) = True
+            mblnFkeyUse(F中止) = True
+            mblnFkeyUse(Fモニター) = True
+            mblnFkeyUse(F新規) = True
+            mblnFkeyUse(F変更) = True
 
-            mblnFkeyUse(8) = True
-            mblnFkeyUse(9) = True
+            mblnFkeyUse(F削除) = True
+            mblnFkeyUse(F印刷) = True
             ' With gint返品DDATE on, F9 is unavailable for the slip types at indexes 1, 2, 3 and 5.
             If gint返品DDATE = 1 Then
                 If cboKUBUN.SelectedIndex = 1 Or cboKUBUN.SelectedIndex = 2 Or cboKUBUN.SelectedIndex = 3 Or cboKUBUN.SelectedIndex = 5 Then
-                    mblnFkeyUse(9) = False
+                    mblnFkeyUse(F印刷) = False
                 End If
             End If
 
             If gblnMT1210 = True Then
-                mblnFkeyUse(10) = True
+                mblnFkeyUse(F商品) = True
             End If
 
             If genmMode = 処理Mode.新規 Then
-                mblnFkeyUse(11) = False
+                mblnFkeyUse(F検索) = False
             Else
-                mblnFkeyUse(11) = True
+                mblnFkeyUse(F検索) = True
             End If
 
-            mblnFkeyUse(12) = False
-            mblnFkeyUse(13) = True
+            mblnFkeyUse(F実行) = False
+            mblnFkeyUse(F担当) = True
             ' F17 (display item settings) is not offered in ASP mode.
-            mblnFkeyUse(17) = Not gblnModeASP           'ASPへ
+            mblnFkeyUse(F設定) = Not gblnModeASP           'ASPへ
 
             ' F5 is only offered when this screen runs under its own program id.
             If gstrPGMID = "H0302NS" Then
@@ -548,12 +548,12 @@ Partial Public Class frmH0302NS
             ' While F1, F3 or F13 is held down with the mouse, the text box exit check is turned
             ' off and mblnChk_Cancel is set. Both are restored when the button is released (e
             ' False).
-            If intI = 1 Or intI = 3 Or intI = 13 Then
+            If intI = F終了 Or intI = F中止 Or intI = F担当 Then
                 NnsTextBox.NnsTextBox.NnsExitCheckSh = False
                 mblnChk_Cancel = True
             End If
 
-            If intI = 10 Then
+            If intI = F商品 Then
                 mblnFlagMT1210 = True
             End If
 
@@ -569,12 +569,12 @@ Partial Public Class frmH0302NS
 
         Select Case e
 
-            Case 1
+            Case F終了
 
                 '終了 F01　Esc
                 Me.Close()
 
-            Case 3
+            Case F中止
                 '画面クリア F03　
 
                 Call sub画面初期化(False)
@@ -605,7 +605,7 @@ Partial Public Class frmH0302NS
 
                 chk原価変更.Checked = False
 
-            Case 6
+            Case F新規
 
                 '新規モード F06
 
@@ -621,13 +621,13 @@ Partial Public Class frmH0302NS
                 lbl原価DateStart.Text = txtSDate.Text
                 lbl原価DateEnd.Text = Today().ToString("yyyy/MM/dd")
 
-                mblnFkeyUse(11) = False
+                mblnFkeyUse(F検索) = False
 
                 Call subFkey_Function()
 
                 Call subSetFocus_KeyControl()
 
-            Case 7
+            Case F変更
 
                 Dim objfrmPassW As FrmPassWard.frmPassW
 
@@ -646,14 +646,14 @@ Partial Public Class frmH0302NS
 
                     Call sub処理区分画面設定(genmMode)
 
-                    mblnFkeyUse(11) = True
+                    mblnFkeyUse(F検索) = True
 
                     Call subFkey_Function()
 
                     Call subSetFocus_KeyControl()
                 End If
 
-            Case 8
+            Case F削除
 
                 Dim objfrmPassW As FrmPassWard.frmPassW
 
@@ -670,7 +670,7 @@ Partial Public Class frmH0302NS
 
                     Call sub処理区分画面設定(genmMode)
 
-                    mblnFkeyUse(11) = True
+                    mblnFkeyUse(F検索) = True
 
                     Call subFkey_Function()
 
@@ -679,7 +679,7 @@ Partial Public Class frmH0302NS
                     chk原価変更.Checked = False
                 End If
 
-            Case 4, 9
+            Case Fモニター, F印刷
 
                 Dim intFLGNO As Integer
                 Dim blnMonitor As Boolean
@@ -691,7 +691,7 @@ Partial Public Class frmH0302NS
                 intFLGNO = cboKUBUN.SelectedIndex + 1
                 blnMonitor = False
 
-                If e = 4 Then blnMonitor = True
+                If e = Fモニター Then blnMonitor = True
 
                 ' Slip types past the fourth skip six flag numbers. For example, SelectedIndex 4
                 ' gives 5 and then 11, and SelectedIndex 5 gives 12. With no selection (-1) the
@@ -739,7 +739,7 @@ Partial Public Class frmH0302NS
 
                 Call subSetFocus_KeyControl()
 
-            Case 10
+            Case F商品
                 'F10：商品マスタ検索
                 mblnFlagMT1210 = True   'F10利用フラグON
                 CntFP.cntsubFP_Focus(10)
@@ -759,7 +759,7 @@ Partial Public Class frmH0302NS
                     Me.ActiveControl = mrsMeisai
                 End If
 
-            Case 11
+            Case F検索
 
                 If genmMode = 処理Mode.変更 Or genmMode = 処理Mode.削除 Then
 
@@ -777,7 +777,7 @@ Partial Public Class frmH0302NS
                 End If
 
 
-            Case 12
+            Case F実行
 
 
                 If mblnDoubleAction Then Exit Sub
@@ -806,7 +806,7 @@ Partial Public Class frmH0302NS
 
                 mblnDoubleAction = False
 
-            Case 13
+            Case F担当
 
                 mblnChk_Cancel = False
 
@@ -817,7 +817,7 @@ Partial Public Class frmH0302NS
                 Call subSetFocus_KeyControl()
 
 
-            Case 15
+            Case F印刷ｸﾘｱ
                 '印刷済にする
                 strMsg = "伝票印刷対象となっているデータを" & vbCrLf & _
                          "　　印刷対象外に変更します。よろしいですか？"
@@ -836,7 +836,7 @@ Partial Public Class frmH0302NS
 
                 CntFP.cntsubFP_Disp(1)
 
-            Case 17
+            Case F設定
 
                 'F17:表示項目設定
                 Dim objfrm設定 As New frmH0302NS_設定
@@ -861,7 +861,7 @@ Partial Public Class frmH0302NS
                 Call subSetFocus_KeyControl()
 
 
-            Case 19
+            Case F履歴
                 '商品仕入履歴
 
                 CntFP.cntsubFP_Focus(7)

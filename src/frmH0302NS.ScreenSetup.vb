@@ -145,7 +145,7 @@ Partial Public Class frmH0302NS
             ' Copies slots 1 to 24 into the caller's array, so blnFkeyUse must have an upper bound
             ' of at least 24. Slots this method never sets, such as 2, 14, 16, 18 and 20 to 24,
             ' keep whatever mcntFP_Init left in them.
-            For i = 1 To 24
+            For i = 1 To C_MAX_Fkey
                 blnFkeyUse(i) = .mcntFPintF_FUNC(i)
             Next
         End With
@@ -408,7 +408,7 @@ Partial Public Class frmH0302NS
                 Me.txtDDate.Text = "2099/12/31"        'Add    2010/07/26
             End If                            'Add 2011/12/20
             If gint返品DDATE = 1 Then
-                mblnFkeyUse(9) = False
+                mblnFkeyUse(F印刷) = False
                 Call subFkey_Function()
             End If
 
@@ -419,8 +419,8 @@ Partial Public Class frmH0302NS
             ' user typed. F9 is turned back on only if it was off, which avoids an extra key panel
             ' refresh.
             Me.txtDDate.Text = ""
-            If Me.mblnFkeyUse(9) = False Then
-                Me.mblnFkeyUse(9) = True
+            If Me.mblnFkeyUse(F印刷) = False Then
+                Me.mblnFkeyUse(F印刷) = True
                 Call subFkey_Function()
             End If
 
@@ -500,9 +500,9 @@ Partial Public Class frmH0302NS
     Private Sub subNextCtrl_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) _
        Handles chkItaku.KeyDown, chkTOKUBAI.KeyDown, chkPrint.KeyDown, cboKUBUN.KeyDown
 
-        ' Key code 13 is Enter. The arguments move forward through tab stops only, include nested
-        ' controls, and wrap around at the end.
-        If e.KeyCode = 13 Then
+        ' The arguments move forward through tab stops only, include nested controls, and wrap
+        ' around at the end.
+        If e.KeyCode = Keys.Enter Then
 
             '次項目へ
             Me.SelectNextControl(Me.ActiveControl, True, True, True, True)
@@ -516,7 +516,7 @@ Partial Public Class frmH0302NS
     Private Sub txtDenp_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtDenp.KeyDown
         Dim strMsg As String = ""
 
-        If e.KeyCode <> 13 Then Exit Sub
+        If e.KeyCode <> Keys.Enter Then Exit Sub
 
         '-----------------------------------------------------
         'データベースのセットシーケンス取得
