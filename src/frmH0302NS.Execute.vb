@@ -376,7 +376,7 @@ Partial Public Class frmH0302NS
                     intRtn = Check_JanBumon()
                     ' The key used for the insert is kept here before gobjSITZ.mudtKey is switched
                     ' to mudtReadKey. The old rows are deleted under the key read at load time,
-                    ' then the insert at 415 runs under this key. If the order changes, the wrong
+                    ' then the insert below runs under this key. If the order changes, the wrong
                     ' slip is deleted or the new one is written under the old key.
                     udtKey = gobjSITZ.mudtKey
 
@@ -396,7 +396,7 @@ Partial Public Class frmH0302NS
                         gobjSITZ.mudtKey = mudtReadKey
 
                         ' The delete uses the detail count as read (gintReadMax), not the screen
-                        ' count, so lines removed on screen are deleted too. The insert at 414
+                        ' count, so lines removed on screen are deleted too. The insert below
                         ' then switches to the screen count.
                         gobjSITZ.mintM_udt_Max = gintReadMax '今シーケンスにあるMEISAIの数
                         blnRtn = gobjSITZ.FncSITZ_Delete_Syori(False)

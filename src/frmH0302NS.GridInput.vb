@@ -63,7 +63,7 @@ Partial Public Class frmH0302NS
                     Exit Select
                 End If
             Case Keys.Home
-                'F9: 他マスター検索
+                'Home: 他マスター検索
                 If mrsMeisai.CurrentCell.Name = "JAN" Then
                     objFrmSYOHN_SELECT = New frmSYOHN_SELECT.mFrmSYOHN_SELECT
                     With objFrmSYOHN_SELECT
@@ -88,7 +88,7 @@ Partial Public Class frmH0302NS
                         e.Handled = True
                     End If
                 End If
-                'F9: 他マスター検索
+                'Home: 他マスター検索
                 If mrsMeisai.CurrentCell.Name = "BUMON" Then
                     Const DP As Integer = 5  '部門マスタ
                     lngRETCD = fnc検索ByMasterGet(DP, Nothing)

@@ -56,7 +56,8 @@ Partial Public Class frmH0302NS
 			strErrMsg = gstrMsg部門未登録
 		End If
 		If strErrMsg <> "" Then
-			' In F7 cancel mode the message is suppressed, but the row is still rejected.
+			' While checks are cancelled (mblnChk_Cancel) the message is suppressed, but the row is
+			' still rejected.
 			If mblnChk_Cancel = False Then
 				MessageBox.Show(strErrMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			End If

@@ -401,7 +401,8 @@ Partial Public Class frmH0302NS
             Me.cboKUBUN.BackColor = Color.Red
 
             ' SelectedIndex is zero-based. In new mode with gint返品DDATE = 1, indices 1 and 5 get
-            ' the placeholder slip date 2099/12/31, and slip printing (F9) is switched off.
+            ' the placeholder slip date 2099/12/31. With gint返品DDATE = 1, slip printing (F9) is
+            ' switched off in every mode.
             If gint返品DDATE = 1 And
                genmMode = 処理Mode.新規 And
                 (Me.cboKUBUN.SelectedIndex = 1 Or Me.cboKUBUN.SelectedIndex = 5) Then    'Add 2011/12/20

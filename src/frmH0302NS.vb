@@ -32,14 +32,14 @@ Partial Public Class frmH0302NS
 
     Private mblnChk_Cancel As Boolean
     Private mblnERR_On As Boolean            '警告抑止フラグ
-    Private mblnFlgUpKey As Boolean          '更新用キーフラグ
+    Private mblnFlgUpKey As Boolean          'Upキー移動中フラグ
 
 
     Private mXml画面定義 As XmlData
 
     '*******************************************************************
     Private mIniCnnState As ConnectionState
-    '取消時フラグ
+    '読込時のキー値
     Private mudtReadKey As clsSITZ.ClsSITZ.Data_Key
 
     Private mdecOldTax As Decimal     '複数税率対応　旧消費税（消費税登録時に使用）

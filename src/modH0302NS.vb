@@ -766,12 +766,12 @@ Friend Module modH0302NS
 
     '*****************************************************************************************************
     'NAME           : fncAdd仕入バラ()
-    'FUNCTION       : 数量を数量×セットのコード数にして、曜日行の追加　##0031
+    'FUNCTION       : 数量を数量×セットのコード数にして、バラ行の追加　##0031
     'PARAMETER      : 
     '   I  ( N/A )  :                                                       
     '   O  ( N/A )  : 
     'RETURN-VALUE   : 
-    '       Boolean
+    '       Integer
     '*****************************************************************************************************
     Public Function fncAdd仕入バラ(ByVal udtM As ClsSITZ.ClsSITZ.Data_M, _
                                   ByRef lstBara As List(Of ClsSITZ.ClsSITZ.Data_M), _
