@@ -70,7 +70,7 @@ Partial Public Class frmH0301NS
                 txtTenpo.Text = gintIni処理店舗.ToString
                 txtTenpo.Enabled = False
                 lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni処理店舗)
-                cboTenpo.Enabled() = False
+                cboTenpo.Enabled = False
                 ' データ項目へ
                 txtH_Denp.Focus()
             Else
@@ -151,7 +151,7 @@ Partial Public Class frmH0301NS
             txtTenpo.Text = gintIni処理店舗.ToString
             txtTenpo.Enabled = False
             lblTenpoNM.Text = fncGetNM_MyTable(gdtbTENPO, gintIni処理店舗)
-            cboTenpo.Enabled() = False
+            cboTenpo.Enabled = False
             ' データ項目へ
             txtH_Denp.Focus()
         Else

@@ -374,7 +374,7 @@ Partial Public Class frmH0302NS
 		Dim lngTDKEI, lngTDKEIS, lngTDKEIN As Decimal
 		Dim lngTUKEI, lngTUKEIS, lngTUKEIN As Decimal
 		Dim lngTAXKIN, lngTKKEIN As Decimal
-		Dim intMACHI As Integer
+		Dim intMRow As Integer
 		Dim intRCount As Integer
 		Dim intMI As Integer
 		Dim intDDATE As Integer
@@ -386,8 +386,8 @@ Partial Public Class frmH0302NS
 		Call subClearT(gudtGoukei)
 
 		intRCount = mrsMeisai.RowCount
-		For intMACHI = 0 To intRCount - 2
-			intMI = intMACHI + 1
+		For intMRow = 0 To intRCount - 2
+			intMI = intMRow + 1
 			With gudtMeisai(intMI)
 				If .intchkDelete = 0 And .intERR = 0 Then
 					lngTKOSU = lngTKOSU + .decKOSU

@@ -30,8 +30,8 @@ Partial Public Class frmH0302NS
         ' gudtGoukei, rows from gudtMeisai, loose lines into .mudtMB and cost changes into
         ' mlstDKIN. Returns 0, or the result of the last fncAdd仕入バラ call, which is negative when
         ' it failed.
-        Dim i2 As Integer
-        Dim i3 As Integer
+        Dim intMI As Integer
+        Dim intMRow As Integer
         Dim intT As Integer
         Dim intTenpo As Integer
         Dim intErr As Integer
@@ -42,7 +42,7 @@ Partial Public Class frmH0302NS
         'エラーフラグセット(現在処理正常)
         intErr = 0
 
-        i3 = 0
+        intMRow = 0
         'UPDATEのための、バラ行クリア（削除or作成データリセット用）
 
         udtMeisai_B = New List(Of Data_M)
@@ -114,25 +114,25 @@ Partial Public Class frmH0302NS
             ' twice.
             mlstDKIN.Clear()
 
-            ' gudtMeisai is 1-based, so grid row i3 is array slot i3 + 1. The grid's last row is
-            ' not read.
-            For i3 = 0 To mrsMeisai.RowCount - 2
-                i2 = i3 + 1
+            ' gudtMeisai is 1-based, so grid row intMRow is array slot intMRow + 1. The grid's last
+            ' row is not read.
+            For intMRow = 0 To mrsMeisai.RowCount - 2
+                intMI = intMRow + 1
 
                 '原価変更(分割作成・後でINSERTのため)
                 If gint原価変更 = 1 Then
                     If genmMode <> 処理Mode.削除 Then
                         If chk原価変更.Checked Then
-                            If gudtMeisai(i2).intchkDelete = 0 Then  '### 010 end
+                            If gudtMeisai(intMI).intchkDelete = 0 Then  '### 010 end
                                 Dim dkn As Syohn
 
                                 dkn.intTENPO = intTenpo
-                                dkn.lngJAN = gudtMeisai(i2).lngJAN
+                                dkn.lngJAN = gudtMeisai(intMI).lngJAN
                                 dkn.intDateS = fncCheck_CInt(lbl原価DateStart.Text)
                                 dkn.intDateE = fncCheck_CInt(lbl原価DateEnd.Text)
-                                dkn.decDKin = gudtMeisai(i2).decDKIN
-                                dkn.decDkinS = gudtMeisai(i2).decDKINS
-                                dkn.decDkinN = gudtMeisai(i2).decDKINN
+                                dkn.decDKin = gudtMeisai(intMI).decDKIN
+                                dkn.decDkinS = gudtMeisai(intMI).decDKINS
+                                dkn.decDkinN = gudtMeisai(intMI).decDKINN
 
                                 mlstDKIN.Add(dkn)
 
@@ -142,12 +142,12 @@ Partial Public Class frmH0302NS
                 End If
 
                 'バラのMrsデータ取得 
-                If gudtMeisai(i2).intMKUBN = 1 AndAlso gudtMeisai(i2).intchkDelete = 0 Then
+                If gudtMeisai(intMI).intMKUBN = 1 AndAlso gudtMeisai(intMI).intchkDelete = 0 Then
 
-                    If gudtMeisai(i2).decKOSU <> 0 Then
-                        If gudtMeisai(i2).intERR = 0 Then
+                    If gudtMeisai(intMI).decKOSU <> 0 Then
+                        If gudtMeisai(intMI).intERR = 0 Then
 
-                            intErr = fncAdd仕入バラ(gudtMeisai(i2), udtMeisai_B, intTenpo, intT)
+                            intErr = fncAdd仕入バラ(gudtMeisai(intMI), udtMeisai_B, intTenpo, intT)
                             ' A negative result ends the loop at once. Later rows then skip the
                             ' zeroing and the KKEI copy below, and that value is returned.
                             If intErr < 0 Then Exit For
@@ -160,26 +160,26 @@ Partial Public Class frmH0302NS
                 End If
 
                 If intT = 3 Then
-                    gudtMeisai(i2).decKOSU = 0
-                    gudtMeisai(i2).decUKEI = 0
-                    gudtMeisai(i2).decUKEIS = 0
-                    gudtMeisai(i2).decUKEIN = 0
+                    gudtMeisai(intMI).decKOSU = 0
+                    gudtMeisai(intMI).decUKEI = 0
+                    gudtMeisai(intMI).decUKEIS = 0
+                    gudtMeisai(intMI).decUKEIN = 0
                 End If
                 If intT = 4 Then
-                    gudtMeisai(i2).decKOSU = 0
-                    gudtMeisai(i2).decDKEI = 0
-                    gudtMeisai(i2).decDKEIS = 0
-                    gudtMeisai(i2).decDKEIN = 0
+                    gudtMeisai(intMI).decKOSU = 0
+                    gudtMeisai(intMI).decDKEI = 0
+                    gudtMeisai(intMI).decDKEIS = 0
+                    gudtMeisai(intMI).decDKEIN = 0
                 End If
 
                 ' KKEI is copied from DKEI after the class-4 zeroing, so for class 4 the copied
                 ' totals are zero too.
-                gudtMeisai(i2).decKKEI = gudtMeisai(i2).decDKEI
-                gudtMeisai(i2).decKKEIS = gudtMeisai(i2).decDKEIS
-                gudtMeisai(i2).decKKEIN = gudtMeisai(i2).decDKEIN
-                gudtMeisai(i2).decPKEIN = 0
+                gudtMeisai(intMI).decKKEI = gudtMeisai(intMI).decDKEI
+                gudtMeisai(intMI).decKKEIS = gudtMeisai(intMI).decDKEIS
+                gudtMeisai(intMI).decKKEIN = gudtMeisai(intMI).decDKEIN
+                gudtMeisai(intMI).decPKEIN = 0
 
-            Next i3
+            Next intMRow
 
             ReDim .mudtM(gudtMeisai.Length)
             ReDim .mudtMB(udtMeisai_B.Count)
@@ -209,8 +209,8 @@ Partial Public Class frmH0302NS
         ' product with no deletion date, and its department exists. Passing rows get intERR 0 and
         ' turn GreenYellow; the others keep the flag.
         Dim blnFlag As Boolean
-        Dim i2 As Integer
-        Dim i3 As Integer
+        Dim intMRow As Integer
+        Dim intMI As Integer
         Dim intTenpo As Integer
 
         intTenpo = fncCheck_CInt(txtTenpo.Text)
@@ -220,8 +220,8 @@ Partial Public Class frmH0302NS
         ReDim gobjSYOHN.mudtSYOHN(0)
         ReDim gobjBumon.mudtBUMON(0)
 
-        For i3 = 1 To mrsMeisai.RowCount - 1
-            With gudtMeisai(i3)
+        For intMI = 1 To mrsMeisai.RowCount - 1
+            With gudtMeisai(intMI)
 
                 If .intERR = 99999999 And .intchkDelete = 0 Then
 
@@ -248,15 +248,15 @@ Partial Public Class frmH0302NS
                         If blnFlag Then
                             .intERR = 0
                             ' Grid rows are 0-based while gudtMeisai is 1-based.
-                            i2 = i3 - 1
-                            Call ChageRowColor(i2, Color.GreenYellow)
+                            intMRow = intMI - 1
+                            Call ChageRowColor(intMRow, Color.GreenYellow)
                         End If
 
                     End If
 
                 End If   '### 010 end
             End With
-        Next i3
+        Next intMI
 
         ' Totals are rebuilt because rows may have just left the error state.
         Call subTotal_Mrs(True)
@@ -326,7 +326,7 @@ Partial Public Class frmH0302NS
         ' its intERR. Returns the 1-based index of the first failing row, or 0 when all pass. No
         ' row is changed.
         Dim blnFlag As Boolean
-        Dim i3 As Integer
+        Dim intMI As Integer
         Dim intTenpo As Integer
 
         Check_JanBumon = 0
@@ -336,8 +336,8 @@ Partial Public Class frmH0302NS
         ReDim gobjSYOHN.mudtSYOHN(0)
         ReDim gobjBumon.mudtBUMON(0)
 
-        For i3 = 1 To mrsMeisai.RowCount - 1
-            With gudtMeisai(i3)
+        For intMI = 1 To mrsMeisai.RowCount - 1
+            With gudtMeisai(intMI)
 
                 If .intchkDelete = 0 Then   '### 010 end
                     'Jan更新チェック
@@ -364,12 +364,12 @@ Partial Public Class frmH0302NS
                     '更新不可のerrがあったとき
                     If blnFlag = False Then
 
-                        Return i3
+                        Return intMI
 
                     End If
                 End If   '### 010 end
             End With
-        Next i3
+        Next intMI
 
     End Function
 
