@@ -33,7 +33,7 @@ Public Class CommDBTests
         Assert.True(objCommDB.pfcDBOpen())
         Assert.Equal(ConnectionState.Open, objCommDB.mcnnMate.State)
 
-        objCommDB.Xml初期設定.Xml担当者 = "1234"
+        objCommDB.Xml初期設定.Xml担当者 = 1234
         objCommDB.psb共通終了()
         objCommDB.mcnnMate.Close()
 

@@ -49,7 +49,7 @@ Public Class DialogsTests
         Call subSlip(20240101, 20240102, 1, 10, 0)
         Call subSlip(20240101, 20240102, 1, 11, 20240105)       ' deleted
         Call subSlip(20240201, 20240203, 2, 12, 0)
-        Call subSQL("INSERT INTO HACYT (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DENP) VALUES (907, 20240110, 1, 1, 5, 20)")
+        Call subSQL("INSERT INTO HACYT (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DENP) VALUES (" & C_KAISYA & ", 20240110, 1, 1, 5, 20)")
         Dim frm As New frmDENP_GET.mFrmDENP_GET
         With frm
             .mcnnMate = mobjCommDB.mcnnMate
@@ -76,8 +76,8 @@ Public Class DialogsTests
 
     <Fact>
     Public Sub ProductSearch_StoreLock_AndSupplier()
-        Call subSQL("INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, SIIRE, DELDATE) VALUES (907, 0, 11, 'りんご', 5, 0), (907, 0, 12, 'みかん', 6, 0)," & _
-                    " (907, 0, 13, '古い', 5, 20240101), (907, 2, 14, '店の品', 5, 0)")
+        Call subSQL("INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, SIIRE, DELDATE) VALUES (" & C_KAISYA & ", 0, 11, 'りんご', 5, 0), (" & C_KAISYA & ", 0, 12, 'みかん', 6, 0)," & _
+                    " (" & C_KAISYA & ", 0, 13, '古い', 5, 20240101), (" & C_KAISYA & ", 2, 14, '店の品', 5, 0)")
         Dim frm As New frmSYOHN_SELECT.mFrmSYOHN_SELECT
         frm.CommDB = mobjCommDB
         frm.mintInKaisya = C_KAISYA

@@ -37,15 +37,6 @@ Public Class EosFormTests
         If mex IsNot Nothing Then Throw New Exception("frmH0301NS: " & mex.Message, mex)
     End Sub
 
-    '--- 明細のチェックボックスを Space で押す
-    Private Sub subTick(ByVal mrs As GcMultiRow, ByVal intRow As Integer, ByVal strCell As String)
-        mrs.Focus()
-        mrs.CurrentCellPosition = New CellPosition(intRow, strCell)
-        Call subPump(20)
-        GetType(GcMultiRow).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mrs, New Object() {New Message, Keys.Space})
-        Call subPump(50)
-    End Sub
-
 
     '--- 一覧ダイアログで strCol = objValue の行を選んで ＯＫ
     Private Sub subPickRow(ByVal dlg As Form, ByVal strCol As String, ByVal objValue As Object)
@@ -55,15 +46,6 @@ Public Class EosFormTests
         Next
         fncAll(dlg).OfType(Of Button).First(Function(b) b.Text = "ＯＫ").PerformClick()
     End Sub
-
-    Private Function fncAll(ByVal ctl As Control) As List(Of Control)
-        Dim lst As New List(Of Control)
-        For Each c As Control In ctl.Controls
-            lst.Add(c)
-            lst.AddRange(fncAll(c))
-        Next
-        Return lst
-    End Function
 
     <Fact>
     Public Sub Receive_OrderByNumber_F12SavesSlipAndReceivedQty()
@@ -88,7 +70,7 @@ Public Class EosFormTests
                                Call subTick(f.mrsMeisai, 1, "chkDelete")
                                Assert.Equal(1, CInt(f.mrsMeisai(1, "chkDelete").Value))
                                Call subType(f.txtDenp, "8001")
-                               Call subKey(f, 12)
+                               Call subKey(f, F実行)
                                Assert.Empty(glstMsg)
 
                                '残りを受ける: 開いている数 (発注 - 入荷済) が出る
@@ -98,9 +80,9 @@ Public Class EosFormTests
                                Assert.StartsWith("発注数:10", f.mrsMeisai(0, "KOSU").ToolTipText)
                                Assert.Equal(5D, CDec(f.mrsMeisai(1, "TEISEI").Value))
                                Call subType(f.txtDenp, "8002")
-                               Call subKey(f, 12)
+                               Call subKey(f, F実行)
                                Assert.Empty(glstMsg)
-                               Call subKey(f, 1)
+                               Call subKey(f, F終了)
                                Assert.False(f.Visible)
                            End Sub)
             Call subOpen0301(frm)
@@ -143,22 +125,22 @@ Public Class EosFormTests
                                                     Assert.Equal(33, CType(d, frmDENP_GET.mFrmDENP_GET).gintInDenpNo)
                                                     Call subPickRow(d, "S_DATE", 20240402)
                                                 End Sub)
-                               Call subKey(f, 11)
+                               Call subKey(f, F検索)
                                Assert.Equal(2, f.mrsMeisai.RowCount)
                                Assert.Equal("2024/04/05", f.txtDDate.Text)
                                Assert.False(f.txtH_Denp.Enabled)
                                Call subType(f.txtDenp, "9002")
-                               Call subKey(f, 12)
+                               Call subKey(f, F実行)
                                Assert.StartsWith("既にこの伝票はあります。", glstMsg.Last)
-                               Call subKey(f, 3)
+                               Call subKey(f, F中止)
                                Assert.Equal(0, f.mrsMeisai.RowCount)
 
                                f.txtH_Denp.Text = "7006"
                                Call subPress(f.txtH_Denp, Keys.Enter)
                                Assert.Equal("全て仕入完了となっています", glstMsg.Last)
                                Assert.Equal(1, CInt(f.mrsMeisai(0, "chkDelete").Value))
-                               Call subKey(f, 3)
-                               Call subKey(f, 1)
+                               Call subKey(f, F中止)
+                               Call subKey(f, F終了)
                            End Sub)
             Call subOpen0301(frm)
             Assert.Equal(4, glstMsg.Count)
@@ -194,8 +176,8 @@ Public Class EosFormTests
                                Assert.Equal(2, f.mrsMeisai.RowCount)
                                Assert.Equal(1D, CDec(f.mrsMeisai(1, "TEISEI").Value))
                                Call subType(f.txtDenp, "8004")
-                               Call subKey(f, 12)
-                               Call subKey(f, 1)
+                               Call subKey(f, F実行)
+                               Call subKey(f, F終了)
                            End Sub)
             Call subOpen0301(frm)
             Assert.Equal(1, glstMsg.Count)
@@ -221,20 +203,20 @@ Public Class EosFormTests
                                f.txtH_Denp.Text = "7003"
                                Call subPress(f.txtH_Denp, Keys.Enter)
                                Call subType(f.txtDenp, "8003")
-                               Call subKey(f, 12)
+                               Call subKey(f, F実行)
                                Assert.Empty(glstMsg)
 
-                               Call subKey(f, 7)
+                               Call subKey(f, F変更)
                                gqueForm.Enqueue(Sub(d) subPickRow(d, "DENP", 7003))
-                               Call subKey(f, 11)
+                               Call subKey(f, F検索)
                                Assert.Equal("既に仕入登録されたデータです。", glstMsg.Last)
                                Assert.Equal("8003", f.txtDenp.Text)
                                Assert.Equal(2, f.mrsMeisai.RowCount)
                                Assert.Equal(10D, CDec(f.mrsMeisai(0, "TEISEI").Value))
                                Call subTypeCell(f.mrsMeisai, 0, "TEISEI", "8")
-                               Call subKey(f, 12)
+                               Call subKey(f, F実行)
                                Assert.Equal("伝票番号 : 8003 を変更登録しました。", f.CntFP.mcntFPstrMsg)
-                               Call subKey(f, 1)
+                               Call subKey(f, F終了)
                            End Sub)
             Call subOpen0301(frm)
             Assert.Equal(1, glstMsg.Count)
@@ -271,7 +253,7 @@ Public Class EosFormTests
                                Assert.StartsWith("パスワードが違います。", glstMsg.Last)
                                Assert.Equal("鈴木", f.CntHP.mcntHP_NAME(9))
 
-                               Call subKey(f, 15)
+                               Call subKey(f, F印刷ｸﾘｱ)
                                Assert.StartsWith("伝票印刷対象となっているデータを", glstMsg.Last)
                                Assert.Equal(" 伝票印刷対象データを対象外に変更しました", f.CntFP.mcntFPstrMsg)
 
@@ -280,17 +262,17 @@ Public Class EosFormTests
                                                     dtb.Select("No = 9")(0)("項目名") = "メモ :"
                                                     CType(d, frmH0301NS_設定).btnOK.PerformClick()
                                                 End Sub)
-                               Call subKey(f, 17)
+                               Call subKey(f, F設定)
                                Assert.Equal("メモ :", f.lblBiko.Text)
 
                                f.txtH_Denp.Text = "7007"
                                Call subPress(f.txtH_Denp, Keys.Enter)
                                Assert.Equal(2, f.mrsMeisai.RowCount)
-                               Call subKey(f, 3)
+                               Call subKey(f, F中止)
                                Assert.Equal(0, f.mrsMeisai.RowCount)
                                Assert.True(f.txtH_Denp.Enabled)
                                Assert.Equal("", f.txtH_Denp.Text)
-                               Call subKey(f, 1)
+                               Call subKey(f, F終了)
                            End Sub)
             Call subOpen0301(frm)
             Assert.Contains("メモ :", IO.File.ReadAllText(strXml, Text.Encoding.Default))
@@ -332,7 +314,7 @@ Public Class EosFormTests
             Assert.False(Application.OpenForms.OfType(Of frmH0301NS).Any(Function(f) f.Visible))
             Assert.Equal(15D, fncDec("SELECT SUM(KOSU) FROM SITZM WHERE KAISYA = 1 AND DENP = 8009 AND DELDATE = 0"))
             Assert.Equal(0D, fncDec("SELECT SUM(SIKOSU) FROM HACYM WHERE KAISYA = 1 AND DENP = 7010"))
-            Call subKey(frm, 3)
+            Call subKey(frm, F中止)
             Assert.True(frm.Visible)
         Finally
             RemoveHandler Application.ThreadException, hdlKey
@@ -347,7 +329,7 @@ Public Class EosFormTests
         Call subSeedOrder(7008)
         Dim frm As frmH0302NS = fncOpenMain()
         Try
-            Call subOn0301(Sub(f) subKey(f, 1))
+            Call subOn0301(Sub(f) subKey(f, F終了))
             Call subOpen0301(frm)
 
             Call subType(frm.txtSiire, "10")
@@ -355,14 +337,14 @@ Public Class EosFormTests
             Call subPress(frm.txtDenp, Keys.Enter)
             Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901234567894")
             Call subTypeCell(frm.mrsMeisai, 0, "KOSU", "3")
-            Call subKey(frm, 12)
+            Call subKey(frm, F実行)
 
             Call subOn0301(Sub(f)
                                f.txtH_Denp.Text = "7008"
                                Call subPress(f.txtH_Denp, Keys.Enter)
                                Call subType(f.txtDenp, "8008")
-                               Call subKey(f, 12)
-                               Call subKey(f, 1)
+                               Call subKey(f, F実行)
+                               Call subKey(f, F終了)
                            End Sub)
             Call subOpen0301(frm)
 
@@ -371,7 +353,7 @@ Public Class EosFormTests
             Call subPress(frm.txtDenp, Keys.Enter)
             Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4909999999996")
             Call subTypeCell(frm.mrsMeisai, 0, "KOSU", "2")
-            Call subKey(frm, 12)
+            Call subKey(frm, F実行)
 
             Assert.Empty(glstMsg)
             Assert.Equal(300D, fncDec("SELECT DKEIN FROM SITZM WHERE KAISYA = 1 AND DENP = 5001 AND DELDATE = 0"))

@@ -174,6 +174,25 @@ Public Module FormHarness
         Return ctl.Controls.Cast(Of Control).Select(Function(c) fncFocused(c)).FirstOrDefault(Function(c) c IsNot Nothing)
     End Function
 
+    '--- 子孫のコントロールを親から順に
+    Public Function fncAll(ByVal ctl As Control) As List(Of Control)
+        Dim lst As New List(Of Control)
+        For Each c As Control In ctl.Controls
+            lst.Add(c)
+            lst.AddRange(fncAll(c))
+        Next
+        Return lst
+    End Function
+
+    '--- 明細のチェックボックスを Space で押す
+    Public Sub subTick(ByVal mrs As GcMultiRow, ByVal intRow As Integer, ByVal strCell As String)
+        mrs.Focus()
+        mrs.CurrentCellPosition = New CellPosition(intRow, strCell)
+        Call subPump(20)
+        GetType(GcMultiRow).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mrs, New Object() {New Message, Keys.Space})
+        Call subPump(50)
+    End Sub
+
     '--- F キーを押す (13..24 は Shift+F1..F12、キーボードの F13..F24 と同じ)
     Public Sub subKey(ByVal frm As Form, ByVal intKey As Integer)
         Dim cntFP As cntFkeyPanel.cntFkeyPanel = frm.Controls.Find("CntFP", True).OfType(Of cntFkeyPanel.cntFkeyPanel).First

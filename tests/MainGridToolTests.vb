@@ -34,9 +34,6 @@ Public Class MainGridToolTests
         btn.PerformClick()
     End Sub
 
-    Private Shared Function fncAll(ByVal ctl As Control) As IEnumerable(Of Control)
-        Return ctl.Controls.Cast(Of Control).SelectMany(Function(c) (New Control() {c}).Concat(fncAll(c)))
-    End Function
 
     '--- 一覧ダイアログで strCol = strValue の行を選んで ＯＫ
     Private Shared Function fncPick(ByVal strCol As String, ByVal strValue As String) As Action(Of Form)
@@ -116,7 +113,7 @@ Public Class MainGridToolTests
             Assert.Equal(70D, fncDec("SELECT DKIN FROM SYOHN WHERE KAISYA = 1 AND TENPO = 1 AND CD = 4901111111118"))
             Call subTypeCell(frm.mrsMeisai, 3, "KOSU", "2")
 
-            Call subKey(frm, 12)
+            Call subKey(frm, F実行)
             Assert.Empty(glstMsg)
             Assert.Equal("4909999999996,0,4901234567894,4901111111118", String.Join(",", _
                 fncCol("SELECT JAN FROM SITZM WHERE KAISYA = 1 AND DENP = 6001 ORDER BY GYO")))
@@ -193,7 +190,7 @@ Public Class MainGridToolTests
                                  strDenp = String.Join(",", grd.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("DENP").Value.ToString))
                                  f.DialogResult = DialogResult.Cancel
                              End Sub)
-            Call subShiftKey(frm, 19)
+            Call subShiftKey(frm, F履歴)
             Assert.Equal("5900", strDenp)
 
             '--- F10: 商品マスタ登録がその商品で開く
@@ -202,7 +199,7 @@ Public Class MainGridToolTests
                                  strNM = CType(fncField(f, "txtJAN"), TextBox).Text & " " & CType(fncField(f, "txtNM"), TextBox).Text
                                  f.DialogResult = DialogResult.Cancel
                              End Sub)
-            Call subKey(frm, 10)
+            Call subKey(frm, F商品)
             Assert.Equal("4901234567894 りんごジュース", strNM)
             Assert.Empty(glstMsg)
         Finally
@@ -224,7 +221,7 @@ Public Class MainGridToolTests
                                  dtb.Select("No = 3")(0)("レベル") = 0               ' 委託仕入を隠す
                                  Call subClick(f, "ＯＫ")
                              End Sub)
-            Call subShiftKey(frm, 17)
+            Call subShiftKey(frm, F設定)
             Assert.Equal(0, gqueForm.Count)
             Assert.Equal("定期便", frm.txtBiko.Text)
             Assert.False(frm.chkItaku.Visible)
@@ -260,7 +257,7 @@ Public Class MainGridToolTests
             Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901234567894")
             Call subTypeCell(frm.mrsMeisai, 0, "KOSU", "2")
             Call subTypeCell(frm.mrsMeisai, 0, "DKIN", "120")
-            Call subKey(frm, 12)
+            Call subKey(frm, F実行)
             Assert.Empty(glstMsg)
             Assert.Equal("20240110:120.00,20240301:100.00", String.Join(",", _
                 fncCol("SELECT DDATE || ':' || DKIN FROM IDO WHERE KAISYA = 1 AND JAN = 4901234567894 ORDER BY DDATE")))

@@ -77,13 +77,13 @@ Public Class MainPrintLookupTests
             Call subPress(frm.txtDenp, Keys.Enter)
             Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901234567894")
             Call subTypeCell(frm.mrsMeisai, 0, "KOSU", "3")
-            Call subKey(frm, 12)
+            Call subKey(frm, F実行)
             Assert.Equal(1D, fncDec("SELECT DENPR FROM SITZT WHERE KAISYA = 1 AND DENP = 6001"))
 
             '--- F4 モニター (閉じる): 全端末の印刷対象、フラグはそのまま
             Dim lstMonitor As New List(Of String)
             gqueForm.Enqueue(fncView(lstMonitor, DialogResult.Cancel))
-            Call subKey(frm, 4)
+            Call subKey(frm, Fモニター)
             Dim strMonitor As String = String.Join(vbLf, lstMonitor)
             For Each intDENP As Integer In {6001, 6002, 6003, 6004}
                 Assert.Contains("伝票番号:" & intDENP, strMonitor)
@@ -94,7 +94,7 @@ Public Class MainPrintLookupTests
             '--- F9 伝票印刷 (印刷): この端末の分だけ、伝票ごとに頁
             Dim lstPrint As New List(Of String)
             gqueForm.Enqueue(fncView(lstPrint, DialogResult.Yes))
-            Call subKey(frm, 9)
+            Call subKey(frm, F印刷)
             Assert.Equal(3, lstPrint.Count)
             Assert.DoesNotContain("伝票番号:6002", String.Join(vbLf, lstPrint))
             Assert.Equal("3", fncDetail(lstPrint, 6001)(3))
@@ -124,11 +124,11 @@ Public Class MainPrintLookupTests
                     Call subTypeCell(frm.mrsMeisai, intRow, "JAN", "4901234567894")
                     Call subTypeCell(frm.mrsMeisai, intRow, "KOSU", "1")
                 Next
-                Call subKey(frm, 12)
+                Call subKey(frm, F実行)
             Next
             Dim lstMonitor As New List(Of String)
             gqueForm.Enqueue(fncView(lstMonitor, DialogResult.Cancel))
-            Call subKey(frm, 4)
+            Call subKey(frm, Fモニター)
             Assert.Equal({"6012", "6011"}, Text.RegularExpressions.Regex.Matches(String.Join(vbLf, lstMonitor), "伝票番号:(\d+)") _
                 .Cast(Of Text.RegularExpressions.Match).Select(Function(m) m.Groups(1).Value))
         Finally
@@ -145,16 +145,16 @@ Public Class MainPrintLookupTests
         Dim frm As frmH0302NS = fncOpenMain()
         Try
             gqueMsgAnswer.Enqueue(DialogResult.No)
-            Call subKey(frm, 15)
+            Call subKey(frm, F印刷ｸﾘｱ)
             Assert.Equal(2D, fncDec("SELECT COUNT(*) FROM SITZT WHERE KAISYA = 1 AND DENPR = 1"))
 
             gqueMsgAnswer.Enqueue(DialogResult.Yes)
-            Call subKey(frm, 15)
+            Call subKey(frm, F印刷ｸﾘｱ)
             Assert.Equal(2, glstMsg.Count)
             Assert.Contains("印刷対象外に変更します", glstMsg(1))
             Assert.Equal(6012D, fncDec("SELECT DENP FROM SITZT WHERE KAISYA = 1 AND DENPR = 1"))
 
-            Call subKey(frm, 9)
+            Call subKey(frm, F印刷)
             Assert.Equal("印刷する伝票はありません。", glstMsg.Last)
         Finally
             frm.Close()
@@ -223,14 +223,14 @@ Public Class MainPrintLookupTests
             '--- 違うパスワード: メッセージ、もう一度参照 (取消)、担当者はそのまま
             gqueForm.Enqueue(fncPick(2))
             gqueForm.Enqueue(fncPassword("9999"))
-            Call subKey(frm, 13)
+            Call subKey(frm, F担当)
             Assert.Equal({"パスワードが違います。担当者入力できません"}, glstMsg)
             Assert.Equal(1L, glngIni担当者)
 
             '--- 合うパスワード
             gqueForm.Enqueue(fncPick(2))
             gqueForm.Enqueue(fncPassword("1234"))
-            Call subKey(frm, 13)
+            Call subKey(frm, F担当)
             Assert.Equal({"00002", "佐藤"}, {frm.CntHP.mcntHP_NAME(8), frm.CntHP.mcntHP_NAME(9)})
             Assert.Equal(2L, glngIni担当者)
             Assert.Single(glstMsg)
@@ -261,13 +261,13 @@ Public Class MainPrintLookupTests
             frm.txtDenp.Text = "7001"
             Call subPress(frm.txtDenp, Keys.Enter)
             Call subTypeCell(frm.mrsMeisai, 0, "JAN", "4901234567894")
-            Call subKey(frm, 3)
+            Call subKey(frm, F中止)
             Assert.Equal({"", "", ""}, {frm.txtSiire.Text, frm.lblSiireNM.Text, frm.txtDenp.Text})
             Assert.Equal(Format(Today, "yyyy/MM/dd"), frm.txtSDate.Text)
             Assert.Equal(0, frm.mrsMeisai.RowCount)
 
             '--- F1: 閉じる
-            Call subKey(frm, 1)
+            Call subKey(frm, F終了)
             Assert.True(frm.IsDisposed OrElse Not frm.Visible)
             Assert.Empty(glstMsg)
         Finally

@@ -18,7 +18,7 @@ Public Class MainSlipTests
             Call subTypeCell(frm.mrsMeisai, i \ 2, "JAN", strLine(i))
             Call subTypeCell(frm.mrsMeisai, i \ 2, "KOSU", strLine(i + 1))
         Next
-        Call subKey(frm, 12)
+        Call subKey(frm, F実行)
     End Sub
 
     '--- F11 の伝票検索 (frmDENP_GET) で伝票番号 intDenp の行を選んで ＯＫ
@@ -28,36 +28,18 @@ Public Class MainSlipTests
                              For Each row As DataGridViewRow In grd.Rows
                                  If CInt(row.Cells("DENP").Value) = intDenp Then grd.CurrentCell = row.Cells(0)
                              Next
-                             Dim btn As Button = fncButtons(f).First(Function(b) b.Text = "ＯＫ")
+                             Dim btn As Button = fncAll(f).OfType(Of Button).First(Function(b) b.Text = "ＯＫ")
                              btn.PerformClick()
                          End Sub)
     End Sub
 
-    Private Function fncButtons(ByVal ctl As Control) As List(Of Button)
-        Dim lst As New List(Of Button)
-        For Each c As Control In ctl.Controls
-            If TypeOf c Is Button Then lst.Add(CType(c, Button))
-            lst.AddRange(fncButtons(c))
-        Next
-        Return lst
-    End Function
-
     '--- パスワード画面 (frmPassW) に入れて ＯＫ (違うときのメッセージに応答できるよう、押すのは応答の後)
     Private Sub subAnswerPass(ByVal strPass As String)
         gqueForm.Enqueue(Sub(f As Form)
-                             fncText(f).Text = strPass
-                             f.BeginInvoke(New Action(AddressOf fncButtons(f).First(Function(b) b.Text = "ＯＫ").PerformClick))
+                             fncAll(f).OfType(Of TextBox).First.Text = strPass
+                             f.BeginInvoke(New Action(AddressOf fncAll(f).OfType(Of Button).First(Function(b) b.Text = "ＯＫ").PerformClick))
                          End Sub)
     End Sub
-
-    Private Function fncText(ByVal ctl As Control) As TextBox
-        For Each c As Control In ctl.Controls
-            If TypeOf c Is TextBox Then Return CType(c, TextBox)
-            Dim txt As TextBox = fncText(c)
-            If txt IsNot Nothing Then Return txt
-        Next
-        Return Nothing
-    End Function
 
     '--- 共通設定のスーパーパスワード
     Private Sub subSetSuperPass(ByVal intPass As Integer)
@@ -68,15 +50,6 @@ Public Class MainSlipTests
         objCommDB.psb共通終了()
     End Sub
 
-    '--- 明細のチェックボックスを Space で押す
-    Private Sub subTick(ByVal mrs As GcMultiRow, ByVal intRow As Integer, ByVal strCell As String)
-        mrs.Focus()
-        mrs.CurrentCellPosition = New CellPosition(intRow, strCell)
-        Call subPump(20)
-        Dim mi As MethodInfo = GetType(GcMultiRow).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance)
-        mi.Invoke(mrs, New Object() {New Message(), Keys.Space})
-        Call subPump(50)
-    End Sub
 
     '--- 伝票 5001 の 1 行目を発注 7001 の 1 行目 (発注 10、入荷済 3) から入荷したことにする
     Private Sub subLinkOrder()
@@ -185,9 +158,9 @@ Public Class MainSlipTests
             Call subLinkOrder()
 
             Call subAnswerPass("1234")
-            Call subKey(frm, 7)
+            Call subKey(frm, F変更)
             Call subPickSlip(5001)
-            Call subKey(frm, 11)
+            Call subKey(frm, F検索)
             Assert.Equal(3, frm.mrsMeisai.RowCount)
             Assert.Equal("りんごジュース", frm.mrsMeisai(0, "JAN_NM").Value)
             Assert.Equal("7001", frm.lblHDenp.Text)
@@ -196,7 +169,7 @@ Public Class MainSlipTests
             Call subTick(frm.mrsMeisai, 1, "chkDelete")         '削除
             Call subTypeCell(frm.mrsMeisai, 2, "JAN", C_SET)    '追加
             Call subTypeCell(frm.mrsMeisai, 2, "KOSU", "1")
-            Call subKey(frm, 12)
+            Call subKey(frm, F実行)
 
             Assert.Empty(glstMsg)
             Assert.Equal(1D, fncLive(5001, "BGYO = 0 AND JAN = " & C_JAN & " AND KOSU = 5 AND HDENP = 7001"))
@@ -222,11 +195,11 @@ Public Class MainSlipTests
             Call subNewSlip(frm, "5001", C_JAN, "3", C_CUP, "1")
             Call subLinkOrder()
             fncSQL("UPDATE SYOHN SET DELDATE = 20240101 WHERE KAISYA = 1 AND CD = " & C_CUP)
-            Call subKey(frm, 7)
+            Call subKey(frm, F変更)
             Call subPickSlip(5001)
-            Call subKey(frm, 11)
+            Call subKey(frm, F検索)
             Call subTypeCell(frm.mrsMeisai, 0, "KOSU", "6")
-            Call subKey(frm, 12)
+            Call subKey(frm, F実行)
 
             Assert.Equal("2 行目の 商品コード 又は 部門コードが マスターに在りません。", glstMsg.First)
             Assert.Equal(1D, fncLive(5001, "JAN = " & C_JAN & " AND KOSU = 3"))
@@ -248,11 +221,11 @@ Public Class MainSlipTests
             Call subLinkOrder()
 
             Call subAnswerPass("1234")
-            Call subKey(frm, 8)
+            Call subKey(frm, F削除)
             Call subPickSlip(5001)
-            Call subKey(frm, 11)
+            Call subKey(frm, F検索)
             Assert.Equal(2, frm.mrsMeisai.RowCount)
-            Call subKey(frm, 12)
+            Call subKey(frm, F実行)
 
             Assert.Empty(glstMsg)
             Dim strToday As String = Today.ToString("yyyyMMdd")
@@ -273,7 +246,7 @@ Public Class MainSlipTests
         Try
             Call subSetSuperPass(1234)
             Call subAnswerPass("9")
-            Call subKey(frm, 7)
+            Call subKey(frm, F変更)
             Assert.Equal("パスワードが違います。", glstMsg.Last)
             Assert.Equal(gstr新規処理, frm.lbl処理区分.Text)
         Finally

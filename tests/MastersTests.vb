@@ -5,10 +5,9 @@ Imports Xunit
 Public Class MastersTests
     Implements IDisposable
 
-    Private ReadOnly C_CONNECT As String = CommDBTests.C_CONNECT
     Private Shared ReadOnly sTABLE() As String = {"SYOHN", "SIIRE", "TANTO", "BUMON", "SETMF", "SYSTM", "SNAME", "EOSCD"}
 
-    Private mcnn As New OracleConnection(C_CONNECT)
+    Private mcnn As New OracleConnection(CommDBTests.C_CONNECT)
     Private mintKaisya As Integer = New Random().Next(100000, 2000000000)
 
     Public Sub New()

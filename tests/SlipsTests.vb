@@ -17,8 +17,8 @@ Public Class SlipsTests
         mobjCommDB.Xml初期設定.Xmlオラクル = CommDBTests.C_CONNECT
         Assert.True(mobjCommDB.pfcDBOpen())
         Call subClear()
-        Call subExec("INSERT INTO BUMON (KAISYA, CD, NM) VALUES (901, 10, 'BUMON10')")
-        Call subExec("INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, BUMON) VALUES (901, 1, 4900000000001, 'SET', 10)")
+        Call subExec("INSERT INTO BUMON (KAISYA, CD, NM) VALUES (" & C_KAISYA & ", 10, 'BUMON10')")
+        Call subExec("INSERT INTO SYOHN (KAISYA, TENPO, CD, NM, BUMON) VALUES (" & C_KAISYA & ", 1, 4900000000001, 'SET', 10)")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -122,10 +122,10 @@ Public Class SlipsTests
 
     <Fact>
     Public Sub Order_ReadWithWildcards_ThenReceivedQuantityUpdated()
-        Call subExec("INSERT INTO HACYT (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DENP) VALUES (901, 20240101, 2, 1, 300, 77)")
+        Call subExec("INSERT INTO HACYT (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DENP) VALUES (" & C_KAISYA & ", 20240101, 2, 1, 300, 77)")
         Call subExec("INSERT INTO HACYM (KAISYA, S_DATE, TENPO, KUBN, SIIRE, DENP, GYO, JAN, KOSU, NDATE, MEMO1)" & _
-                     " VALUES (901, 20240101, 2, 1, 300, 77, 1, 4900000000001, 10, 20240103, 'm1')," & _
-                     "        (901, 20240101, 2, 1, 300, 77, 2, 4900000000002, 4, 20240103, 'm2')")
+                     " VALUES (" & C_KAISYA & ", 20240101, 2, 1, 300, 77, 1, 4900000000001, 10, 20240103, 'm1')," & _
+                     "        (" & C_KAISYA & ", 20240101, 2, 1, 300, 77, 2, 4900000000002, 4, 20240103, 'm2')")
         Dim obj As New clsHACY.ClsHACY
         obj.mcnnMate = mcnn
         obj.mintKaisya = C_KAISYA
@@ -158,7 +158,7 @@ Public Class SlipsTests
         Assert.Equal(4D, obj.mudtM(1).decSIKOSU)
         Assert.Equal(1008, obj.mudtM(1).intSIDENP)
         Assert.Equal(20240105, obj.mudtM(1).intSIENDDATE)
-        Assert.Equal(0D, fncScalar("SELECT SIKOSU FROM HACYM WHERE KAISYA = 901 AND GYO = 1"))
+        Assert.Equal(0D, fncScalar("SELECT SIKOSU FROM HACYM WHERE KAISYA = " & C_KAISYA & " AND GYO = 1"))
     End Sub
 
 End Class

@@ -196,9 +196,6 @@ Namespace GrapeCity.Win.MultiRow
             Return True
         End Function
 
-        Public Shadows Sub ClearSelection()
-            MyBase.ClearSelection()
-        End Sub
 #End Region
 
 #Region "Build"
