@@ -786,7 +786,6 @@ Friend Module modH0302NS
         Dim intMaxCnt As Integer
         Dim udtBara As New ClsSITZ.ClsSITZ.Data_M
 
-
         With gobjSETMF
             .mintKaisya = gintIni会社
             .mintTenpo = intTenpo

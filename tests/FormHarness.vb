@@ -171,7 +171,7 @@ Public Module FormHarness
 
     Private Function fncFocused(ByVal ctl As Control) As Control
         If ctl.Focused Then Return ctl
-        Return ctl.Controls.Cast(Of Control).Select(Function(c) fncFocused(c)).FirstOrDefault(Function(c) c IsNot Nothing)
+        Return fncAll(ctl).FirstOrDefault(Function(c) c.Focused)
     End Function
 
     '--- 子孫のコントロールを親から順に
